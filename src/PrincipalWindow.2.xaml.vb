@@ -1,0 +1,3 @@
+Partial Public Class PrincipalWindow
+    Inherits System.Windows.Window
+End Class
