@@ -52,7 +52,7 @@ Public Class ComandaItens
 
     End Sub
     Public Sub CarregaDados(Optional byOrderBy As String = "P.Nome")
-        Dim Rst As New CentralDranolix.Net.Recordset()
+        Dim Rst As New CentralCompumate.Net.Recordset()
         ' Builds a comma-separated add-on list; STUFF(..., 1, 2, '') drops the leading ", ", items
         ' of Tipo 1 get a "qty x " prefix, and no add-ons give ''.
         glSQL3 = "isnull((select stuff(( select ', ' + Case When ISnull(ComandaItemObservacao.Tipo, 0) = 1 then Convert(nvarchar(20), Convert(int, ISnull(ComandaItemObservacao.Qtde, 0))) + ' x ' + touchObservacao.Nome else touchObservacao.Nome end "
@@ -163,7 +163,7 @@ Public Class ComandaItens
             End If
 
             'Deletar o Item da Comanda!
-            Dim Rst As New CentralDranolix.Net.Recordset()
+            Dim Rst As New CentralCompumate.Net.Recordset()
             glSQL2 = "select ProdutoComboControle from Comanda where controle = " & sender.DataContext.Item("Controle")
             Rst.OpenService(glSQL2, "Comanda", "GERAL", False, True, 0)
             ' If the row is no longer found, nothing is deleted and the list is not reloaded.

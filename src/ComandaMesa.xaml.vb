@@ -1,7 +1,7 @@
 Imports System.Windows
 Imports System.Windows.Controls
 Imports System.Windows.Input
-Imports CentralDranolix.Net
+Imports CentralCompumate.Net
 Partial Public Class ComandaMesa
 
     Private ReadOnly fToast As New Toast.Toast

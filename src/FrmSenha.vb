@@ -1,4 +1,4 @@
-Imports CentralDranolix.Net
+Imports CentralCompumate.Net
 
 Public Class FrmSenha
 
@@ -33,7 +33,7 @@ Public Class FrmSenha
         llSQL.Add("Item", byItem, Recordset.TP.Decimal)
         llSQL.Add("Produto", glCommander.SoNumeros(byProduto, 0), Recordset.TP.Decimal)
         On Error Resume Next
-        ExecuteService(String.Format("INSERT INTO LogDranolix {0}", llSQL.Insert()))
+        ExecuteService(String.Format("INSERT INTO LogDranolix {0}", llSQL.Insert()), "GERAL", Guid.NewGuid)
         On Error GoTo 0
         glOperadorValidado = True
     End Function

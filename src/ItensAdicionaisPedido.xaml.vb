@@ -1,6 +1,6 @@
 Imports System.Windows
 Imports System.Windows.Input
-Imports CentralDranolix.Net
+Imports CentralCompumate.Net
 
 Public Class ItensAdicionaisPedido
 

@@ -1,5 +1,5 @@
 Imports System.Data.OleDb
-Imports CentralDranolix.Net
+Imports CentralCompumate.Net
 Imports MessagingToolkit.Barcode
 
 Imports System.Windows.Input

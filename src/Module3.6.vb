@@ -1,4 +1,4 @@
-Imports CentralDranolix.Net
+Imports CentralCompumate.Net
 
 Partial Module Module3
 

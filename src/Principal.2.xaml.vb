@@ -8,7 +8,7 @@ Imports System.Windows.Threading
 Imports System.Runtime.CompilerServices
 Imports Toast.Toast
 Imports System.Threading
-Imports CentralDranolix.Net
+Imports CentralCompumate.Net
 
 Partial Public Class PrincipalWindow
     Inherits System.Windows.Window

@@ -1,6 +1,6 @@
 Imports System.Windows
 Imports System.Windows.Input
-Imports CentralDranolix.Net
+Imports CentralCompumate.Net
 Imports TouchTerminalVenda.CustomXaml
 Imports System.Windows.Controls
 

@@ -90,8 +90,8 @@ Public Class ReservaInfo
 
         ' Only the first two characters (the hour) are compared, so "22:30" gives 22 and minutes
         ' are ignored.
-        Dim lIntHoraIni As Integer = Left(fHoraIni, 2)
-        Dim lIntHoraFim As Integer = Left(fHoraFim, 2)
+        Dim lIntHoraIni As Integer = Strings.Left(fHoraIni, 2)
+        Dim lIntHoraFim As Integer = Strings.Left(fHoraFim, 2)
 
         ' A 22:00–02:00 shift on day D gives D 22:00 to D+1 02:00; equal hours stay on the same
         ' day.

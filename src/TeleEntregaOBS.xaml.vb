@@ -2,7 +2,7 @@ Imports System.Windows.Controls
 Imports System.Windows.Input
 Imports System.IO.Ports
 Imports System.Collections
-Imports CentralDranolix.Net
+Imports CentralCompumate.Net
 Imports System.Threading.Thread
 Imports System.Text.RegularExpressions
 Imports System.ServiceModel

@@ -161,7 +161,7 @@ Public Class FrmAutoPeso
             End If
             vNovaComanda = True
         Else
-            If Not ExibeMensagem($"Comanda {pbComanda} está aberta.{CrLf(2)}Deseja lançar/gravar o peso ({lblPeso.Text}) na comanda?", MessageBoxOptions.TipoMensagemMSGBOX.SimNao, MessageBoxOptions.TipoMensagemIconeMSGBOX.Alerta) Then
+            If Not ExibeMensagem($"Comanda {pbComanda} está aberta.{CrLf(2)}Deseja lançar/gravar o peso ({lblPeso.Text}) na comanda?", DialogTypes.TipoMensagemMSGBOX.SimNao, DialogTypes.TipoMensagemIconeMSGBOX.Alerta) Then
                 Exit Sub
             End If
         End If

@@ -1,0 +1,379 @@
+Module Module1
+    Public glCommander As New Commander
+    Public glUsuario As String = ""
+
+    ' The VB6 key codes the forms still compare with.
+    Public Const vbKeyF2 As Integer = Keys.F2
+    Public Const vbKeyF5 As Integer = Keys.F5
+
+#Region "Globais"
+
+    ' Text of the last queries built.
+    Public glSQL1 As String = ""
+    Public glSQL2 As String = ""
+    Public glSQL3 As String = ""
+
+    ' Company row and this terminal: Inicia.
+    Public glTblEmpresa As New Recordset
+    Public glUF As String = ""
+    Public glTerminal As Integer = 1
+    Public glScreenWidth As Integer
+    Public glScreenHeight As Integer
+    Public glTouchTerminalUtilizarTecladoVirtual As Boolean
+    Public glTouchTerminalLimiteInferiorComandaInicial As String = ""
+    Public glAutoPesoConfigFilial As Integer
+    Public glAutoPesoConfigProdutosComanda As String = ""
+    Public glAutoPesoConfigPortaSerialBalanca As String = ""
+    Public glAutoPesoConfigSolicitarNumeroComanda As Integer
+    Public glAutoPesoConfigImprimirComanda As Integer
+    Public glAutoPesoConfigImprimirComandaCodigo As Integer
+
+    ' Back-office settings of this terminal: CarregaConfiguracaoRetaguarda.
+    Public glTelaInicial As Integer
+    Public glMostrarBarraTarefasWindows As Boolean
+    Public glCategoriaIconeBase64 As Integer
+    Public glUtilizarImagensProcessadas As Boolean
+    Public glTelaFundoBrancoTeleEntrega As Boolean
+    Public glTelaFundoBrancoVemBuscar As Boolean
+    Public glTempoTimerComandas As Integer
+    Public glPARARTempoTimerComandas As Boolean
+    Public glSetor As Integer
+    Public glListaPreco As Integer = 1
+    Public glAutoPeso As Boolean
+    Public glExigirSenha As Boolean
+    Public glClienteObrigatorio As Boolean
+    Public glMesaObrigatorio As Boolean
+    Public glMesaObrigatorioNoFechamento As Boolean
+    Public glMostrarEstoqueDiario As Boolean
+    Public glUsarTeleEntregaSimplificado As Boolean
+    Public glUtilizarLayoutSabor As Boolean
+    Public glUtilizarPeso As Boolean
+    Public glUtilizarProdutoComAreas As Boolean
+    Public glUtilizarTabelaListaPrecoProcessada As Boolean
+    Public glInformarClienteObsNoFechamento As Boolean
+    Public glImprimirSiteAutomatico As Boolean
+    Public glPesoEmGramas As Boolean
+    Public glMaxAdicionarObs As String = ""
+    Public glMaxRemoverObs As String = ""
+    Public glECFArredonda As String = ""
+    Public glDigitosBalanca As String = ""
+    Public glTempoMedioProducao As Integer
+    Public glImprimirAdicionaisNegrito As Boolean
+    Public glImprimirAdicionaisNovaLinha As Boolean
+    Public glImprimirBarcodeNaConferencia As Boolean
+    Public glImprimirCancelamentos As Boolean
+    Public glImprimirClienteTeleEntregaNoSetor As Boolean
+    Public glImprimirComandaTCPIP As Boolean
+    Public glImprimirComandaTCPIPItemAItem As Boolean
+    Public glImprimirDataHoraEntrega As Boolean
+    Public glImprimirDocumentoClienteConferencia As Boolean
+    Public glImprimirItensComDuplaAltura As Boolean
+    Public glImprimirItensComDuplaLargura As Boolean
+    Public glImprimirItensNegrito As Boolean
+    Public glImprimirOBSTeleEntregaNoSetor As Boolean
+    Public glImprimirObsNegrito As Boolean
+    Public glImprimirPontilhadoEntreItens As Boolean
+    Public glImprimirQRCodeNaConferencia As Boolean
+    Public glImprimirSequencialDia As Boolean
+    Public glImprimirTipoEntregaTeleEntregaNoSetor As Boolean
+    Public glImprimirTituloCabecalhoTCPIP As Boolean
+    Public glImprimirUtensiliosJuntoItensSetor As Boolean
+    Public glImprimirValorTeleEntregaSetor As Boolean
+    Public glImprimirValoresETotais As Boolean
+    Public glAvancarCabecalhoLinhas As Integer
+    Public glAvancarRodapeLinhas As Integer
+    Public glViasConferenciaTeleEntregaVemBuscar As Integer
+    Public glImpressoraGeral As Integer
+    Public glCaminhoLogo As String = ""
+    Public glObservacaoFixaConferencia As String = ""
+    Public glAbrirWhatsAposAlterarStatusDelivery As Boolean
+    Public glChavePixEnvioMensagemWhats As String = ""
+    Public glDeliveryLinkSite As String = ""
+
+    ' Shared default entries: CarregaConfiguracaoEntradaPadrao.
+    Public glListaPesquisaLikeAtivo As Boolean
+    Public glTerminalPDVCondicaoPGTOAdiantamento As String = ""
+    Public glTerminalPDVOcultarObservacaoCliente As Boolean
+    Public glTerminalPDVValorLimiteCredito As String = ""
+
+    ' State of the session and of the open screens.
+    Public glVendedor As Integer
+    Public glOperadorOculto As Integer
+    Public glOperadorValidado As Boolean
+    Public glCodigoOperadorValidado As String = ""
+    Public glCliente As Double
+    Public glMenorIdade As Boolean
+    Public glMesaItens As Integer
+    Public glDataEntregar As String = ""
+    Public glHoraEntregar As String = ""
+    Public glHora As Integer
+    Public glMinuto As Integer
+    Public glTurno As Integer
+    Public glAmbiente As Integer
+    Public glErroFecharTela As Boolean
+    Public glAtualizarPeso As Boolean
+    Public glTeleEntregaVoltarSemFinalizar As Boolean
+    Public glUtensiliosVoltarSemFinalizar As Boolean
+    Public glListUtensilioSetor As New List(Of Classes.UtensilioSetor)
+    Public glFontStrokeThikness As Double
+    Public glPrinter As String = ""
+    Public glImpressora_Local_USB As String = ""
+    Public glFonteSizeImpressaoComandaBalanca As Short
+    Public glTimeOut As Integer
+    Public glPortaSerialBalanca As String = ""
+    Public glPesoAnt As Decimal
+    Public glPesoBalanca As Decimal
+    Public glBalancaEstavelComPesoPositivo As Boolean
+
+    Public pbComanda As Double
+    Public pbComandaTeleEntrega As Double
+    Public pbComandaVemBuscar As Double
+    Public pbMesa As Integer
+    Public pbClienteComandaTeleEntregaVemBuscar As Double
+    Public pbCodigoEnderecoClienteComandaTeleEntregaVemBuscar As Double
+    Public pbNomeVemBuscarTeleEntrega As String = ""
+    Public pbValorProdutoBalanca As Double
+
+#End Region
+
+    ''' <summary>True when another copy of this program is already running.</summary>
+    Public Function PrevInstance() As Boolean
+        Return Process.GetProcessesByName(Process.GetCurrentProcess.ProcessName).Length > 1
+    End Function
+
+    ''' <summary>Ends the other running copies of this program.</summary>
+    Public Sub KillProcessTouchTerminalVenda()
+        Dim lAtual As Process = Process.GetCurrentProcess
+        For Each lProcesso As Process In Process.GetProcessesByName(lAtual.ProcessName)
+            If lProcesso.Id <> lAtual.Id Then lProcesso.Kill()
+        Next
+    End Sub
+
+    ''' <summary>True when a program of that name is running.</summary>
+    Public Function VerificaAplicativoAberto(byNome As String) As Boolean
+        Return Process.GetProcessesByName(byNome).Length > 0
+    End Function
+
+    ''' <summary>byQtde line breaks.</summary>
+    Public Function CrLf(byQtde As Integer) As String
+        Dim lTexto As String = ""
+        For i As Integer = 1 To byQtde
+            lTexto &= vbCrLf
+        Next
+        Return lTexto
+    End Function
+
+    ''' <summary>Moves the focus to the previous control of the active form.</summary>
+    Public Sub SetPosUp()
+        Dim lForm As Form = Form.ActiveForm
+        If lForm IsNot Nothing Then lForm.SelectNextControl(lForm.ActiveControl, False, True, True, True)
+    End Sub
+
+    ''' <summary>Moves the focus to the next control of the active form.</summary>
+    Public Sub SetPosDown()
+        Dim lForm As Form = Form.ActiveForm
+        If lForm IsNot Nothing Then lForm.SelectNextControl(lForm.ActiveControl, True, True, True, True)
+    End Sub
+
+    ''' <summary>Shows byMensagem with the buttons of byTipo and the icon of byIcone; True when confirmed.</summary>
+    Public Function ExibeMensagem(byMensagem As String, byTipo As DialogTypes.TipoMensagemMSGBOX, byIcone As DialogTypes.TipoMensagemIconeMSGBOX) As Boolean
+        Dim lMensagem As New DialogTypes With {.pbMensagemMSGBOX = byMensagem, .pbTipoMensagemMSGBOX = byTipo, .pbTipoMensagemIconeMSGBOX = byIcone}
+        Return lMensagem.ShowDialog
+    End Function
+
+#Region "Configurações"
+
+    ' Key/value rows of TouchTerminalConfig for this terminal, and of DeliveryConfig.
+    Private fConfiguracao As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)
+
+    ''' <summary>A setting of this machine, kept in the registry under the program's name.</summary>
+    Private Function ConfiguracaoTerminal(byChave As String, Optional byPadrao As String = "") As String
+        Return GetSetting(Process.GetCurrentProcess.ProcessName, "Configurações", byChave, byPadrao)
+    End Function
+
+    ''' <summary>The Dado of a back-office setting, or "" when it has no row.</summary>
+    Private Function Configuracao(byChave As String) As String
+        Dim lDado As String = Nothing
+        If Not fConfiguracao.TryGetValue(byChave, lDado) Then lDado = ""
+        Return lDado
+    End Function
+
+    ''' <summary>byValor written into SQL by its TP, the way Recordset.Add writes it.</summary>
+    Private Function ValorSQL(byValor As Object, byTipo As Recordset.TP) As String
+        Dim lValor As New Recordset
+        lValor.Add("V", byValor, byTipo)
+        Return Mid(lValor.Update(), Len("SET V = ") + 1)
+    End Function
+
+    ''' <summary>
+    ''' Reads this terminal's settings from the registry (its number, keyboard, auto-weigh), the
+    ''' screen size and the company row, and points the TextBoxEx lookups at the service.
+    ''' </summary>
+    Public Sub Inicia()
+        glTerminal = glCommander.ValNull(ConfiguracaoTerminal("TouchTerminalVendaTerminal"), 1)
+        glTouchTerminalUtilizarTecladoVirtual = ConfiguracaoTerminal("TouchTerminalUtilizarTecladoVirtual") = "1"
+        glTouchTerminalLimiteInferiorComandaInicial = ConfiguracaoTerminal("TouchTerminalLimiteInferiorComandaInicial")
+        glAutoPesoConfigFilial = glCommander.ValNull(ConfiguracaoTerminal("AutoPesoConfigFilial"), "**")
+        glAutoPesoConfigProdutosComanda = ConfiguracaoTerminal("AutoPesoConfigProdutosComanda")
+        glAutoPesoConfigPortaSerialBalanca = ConfiguracaoTerminal("AutoPesoConfigPortaSerialBalanca")
+        glAutoPesoConfigSolicitarNumeroComanda = glCommander.ValNull(ConfiguracaoTerminal("AutoPesoConfigSolicitarNumeroComanda"), "**")
+        glAutoPesoConfigImprimirComanda = glCommander.ValNull(ConfiguracaoTerminal("AutoPesoConfigImprimirComanda"), "**")
+        glAutoPesoConfigImprimirComandaCodigo = glCommander.ValNull(ConfiguracaoTerminal("AutoPesoConfigImprimirComandaCodigo"), "**")
+
+        glScreenWidth = Screen.PrimaryScreen.Bounds.Width
+        glScreenHeight = Screen.PrimaryScreen.Bounds.Height
+
+        glTblEmpresa.OpenService("SELECT * FROM Empresa", "Empresa", "GERAL")
+        If Not glTblEmpresa.EOF Then glUF = glCommander.ValNull(glTblEmpresa.Fields("UF"), "")
+
+        TextBoxEx.TextBoxEx.Consulta = Function(bySql As String, byBase As String)
+                                           Dim lTabela As New Recordset
+                                           lTabela.OpenService(bySql, "", byBase)
+                                           Return lTabela
+                                       End Function
+    End Sub
+
+    ''' <summary>
+    ''' Loads the back-office settings of this terminal: the rows (Chave, Dado) of TouchTerminalConfig
+    ''' with Terminal = glTerminal, and the delivery settings of DeliveryConfig. Flags are "1" when on;
+    ''' a setting with no row keeps its default.
+    ''' </summary>
+    Public Sub CarregaConfiguracaoRetaguarda()
+        Dim lRs As New Recordset
+
+        fConfiguracao.Clear()
+        lRs.OpenService("SELECT Chave, Dado FROM TouchTerminalConfig WHERE Terminal = " & ValorSQL(glTerminal, Recordset.TP.Numerico), "TouchTerminalConfig", "GERAL")
+        While Not lRs.EOF
+            fConfiguracao(lRs.Fields("Chave")) = glCommander.ValNull(lRs.Fields("Dado"), "")
+            lRs.MoveNext()
+        End While
+        lRs.OpenService("SELECT Chave, Dado FROM DeliveryConfig", "DeliveryConfig", "GERAL")
+        While Not lRs.EOF
+            fConfiguracao(lRs.Fields("Chave")) = glCommander.ValNull(lRs.Fields("Dado"), "")
+            lRs.MoveNext()
+        End While
+
+        glTelaInicial = glCommander.ValNull(Configuracao("TelaInicial"), "**")
+        glMostrarBarraTarefasWindows = Configuracao("MostrarBarraTarefasWindows") = "1"
+        glCategoriaIconeBase64 = glCommander.ValNull(Configuracao("CategoriaIconeBase64"), "**")
+        glUtilizarImagensProcessadas = Configuracao("UtilizarImagensProcessadas") = "1"
+        glTelaFundoBrancoTeleEntrega = Configuracao("TelaFundoBrancoTeleEntrega") = "1"
+        glTelaFundoBrancoVemBuscar = Configuracao("TelaFundoBrancoVemBuscar") = "1"
+        glTempoTimerComandas = glCommander.ValNull(Configuracao("TempoTimerComandas"), "**")
+        glPARARTempoTimerComandas = Configuracao("PARARTempoTimerComandas") = "1"
+        glSetor = glCommander.ValNull(Configuracao("Setor"), "**")
+        glAutoPeso = Configuracao("AutoPeso") = "1"
+        glExigirSenha = Configuracao("ExigirSenha") = "1"
+        glClienteObrigatorio = Configuracao("ClienteObrigatorio") = "1"
+        glMesaObrigatorio = Configuracao("MesaObrigatorio") = "1"
+        glMesaObrigatorioNoFechamento = Configuracao("MesaObrigatorioNoFechamento") = "1"
+        glMostrarEstoqueDiario = Configuracao("MostrarEstoqueDiario") = "1"
+        glUsarTeleEntregaSimplificado = Configuracao("UsarTeleEntregaSimplificado") = "1"
+        glUtilizarLayoutSabor = Configuracao("UtilizarLayoutSabor") = "1"
+        glUtilizarPeso = Configuracao("UtilizarPeso") = "1"
+        glUtilizarProdutoComAreas = Configuracao("UtilizarProdutoComAreas") = "1"
+        glUtilizarTabelaListaPrecoProcessada = Configuracao("UtilizarTabelaListaPrecoProcessada") = "1"
+        glInformarClienteObsNoFechamento = Configuracao("InformarClienteObsNoFechamento") = "1"
+        glImprimirSiteAutomatico = Configuracao("ImprimirSiteAutomatico") = "1"
+        glPesoEmGramas = Configuracao("PesoEmGramas") = "1"
+        glMaxAdicionarObs = Configuracao("MaxAdicionarObs")
+        glMaxRemoverObs = Configuracao("MaxRemoverObs")
+        glECFArredonda = Configuracao("ECFArredonda")
+        glDigitosBalanca = Configuracao("DigitosBalanca")
+        glTempoMedioProducao = glCommander.ValNull(Configuracao("TempoMedioProducao"), "**")
+
+        glImprimirAdicionaisNegrito = Configuracao("ImprimirAdicionaisNegrito") = "1"
+        glImprimirAdicionaisNovaLinha = Configuracao("ImprimirAdicionaisNovaLinha") = "1"
+        glImprimirBarcodeNaConferencia = Configuracao("ImprimirBarcodeNaConferencia") = "1"
+        glImprimirCancelamentos = Configuracao("ImprimirCancelamentos") = "1"
+        glImprimirClienteTeleEntregaNoSetor = Configuracao("ImprimirClienteTeleEntregaNoSetor") = "1"
+        glImprimirComandaTCPIP = Configuracao("ImprimirComandaTCPIP") = "1"
+        glImprimirComandaTCPIPItemAItem = Configuracao("ImprimirComandaTCPIPItemAItem") = "1"
+        glImprimirDataHoraEntrega = Configuracao("ImprimirDataHoraEntrega") = "1"
+        glImprimirDocumentoClienteConferencia = Configuracao("ImprimirDocumentoClienteConferencia") = "1"
+        glImprimirItensComDuplaAltura = Configuracao("ImprimirItensComDuplaAltura") = "1"
+        glImprimirItensComDuplaLargura = Configuracao("ImprimirItensComDuplaLargura") = "1"
+        glImprimirItensNegrito = Configuracao("ImprimirItensNegrito") = "1"
+        glImprimirOBSTeleEntregaNoSetor = Configuracao("ImprimirOBSTeleEntregaNoSetor") = "1"
+        glImprimirObsNegrito = Configuracao("ImprimirObsNegrito") = "1"
+        glImprimirPontilhadoEntreItens = Configuracao("ImprimirPontilhadoEntreItens") = "1"
+        glImprimirQRCodeNaConferencia = Configuracao("ImprimirQRCodeNaConferencia") = "1"
+        glImprimirSequencialDia = Configuracao("ImprimirSequencialDia") = "1"
+        glImprimirTipoEntregaTeleEntregaNoSetor = Configuracao("ImprimirTipoEntregaTeleEntregaNoSetor") = "1"
+        glImprimirTituloCabecalhoTCPIP = Configuracao("ImprimirTituloCabecalhoTCPIP") = "1"
+        glImprimirUtensiliosJuntoItensSetor = Configuracao("ImprimirUtensiliosJuntoItensSetor") = "1"
+        glImprimirValorTeleEntregaSetor = Configuracao("ImprimirValorTeleEntregaSetor") = "1"
+        glImprimirValoresETotais = Configuracao("ImprimirValoresETotais") = "1"
+        glAvancarCabecalhoLinhas = glCommander.ValNull(Configuracao("AvancarCabecalhoLinhas"), "**")
+        glAvancarRodapeLinhas = glCommander.ValNull(Configuracao("AvancarRodapeLinhas"), "**")
+        glViasConferenciaTeleEntregaVemBuscar = glCommander.ValNull(Configuracao("ViasConferenciaTeleEntregaVemBuscar"), "**")
+        glImpressoraGeral = glCommander.ValNull(Configuracao("ImpressoraGeral"), "**")
+        glCaminhoLogo = Configuracao("CaminhoLogo")
+        glObservacaoFixaConferencia = Configuracao("ObservacaoFixaConferencia")
+
+        glAbrirWhatsAposAlterarStatusDelivery = Configuracao("DeliveryAbrirWhatsAposAlterarStatus") = "1"
+        glChavePixEnvioMensagemWhats = Configuracao("DeliveryChavePixEnvioMensagemWhats")
+        glDeliveryLinkSite = Configuracao("DeliveryLinkSite")
+
+        Carrega_glListaPreco(glTerminal)
+    End Sub
+
+    ''' <summary>The price list of byTerminal: its ListaPreco row in TouchTerminalConfig, else list 1.</summary>
+    Public Sub Carrega_glListaPreco(byTerminal As Integer)
+        Dim lRs As New Recordset
+
+        glListaPreco = 1
+        lRs.OpenService("SELECT Dado FROM TouchTerminalConfig WHERE Chave = 'ListaPreco' AND Terminal = " & ValorSQL(byTerminal, Recordset.TP.Numerico), "TouchTerminalConfig", "GERAL")
+        If Not lRs.EOF Then glListaPreco = glCommander.ValNull(lRs.Fields("Dado"), 1)
+    End Sub
+
+    ''' <summary>
+    ''' Fills the processed price table ComandaListaPreco of this operator and price list with
+    ''' today's prices of TabelaListaPreco.
+    ''' </summary>
+    Public Sub Atualiza_Precos()
+        Dim lOperador As String = ValorSQL(glUsuario, Recordset.TP.Numerico)
+        Dim lLista As String = ValorSQL(glListaPreco, Recordset.TP.Numerico)
+
+        If ExecuteService("DELETE FROM ComandaListaPreco WHERE Operador = " & lOperador & " AND Lista = " & lLista, "GERAL", Guid.NewGuid) Then
+            ExecuteService("INSERT INTO ComandaListaPreco (Operador, Lista, Produto, Un, Preco) " &
+                           "SELECT " & lOperador & ", " & lLista & ", Produto, Un, Preco " &
+                           "FROM TabelaListaPreco (" & lLista & ", " & ValorSQL(Now.ToString("yyyy-MM-dd"), Recordset.TP.Texto) & ", 0, 0)", "GERAL", Guid.NewGuid)
+        End If
+    End Sub
+
+    ''' <summary>Loads the shared default entries (EntradaPadrao) the screens use.</summary>
+    Public Sub CarregaConfiguracaoEntradaPadrao()
+        glListaPesquisaLikeAtivo = PegaEntradaPadraoService("ListaPesquisaLikeAtivo") = "1"
+        glTerminalPDVCondicaoPGTOAdiantamento = PegaEntradaPadraoService("TerminalPDVCondicaoPGTOAdiantamento")
+        glTerminalPDVOcultarObservacaoCliente = PegaEntradaPadraoService("TerminalPDVOcultarObservacaoCliente") = "1"
+        glTerminalPDVValorLimiteCredito = PegaEntradaPadraoService("TerminalPDVValorLimiteCredito")
+    End Sub
+
+    ''' <summary>The Dado of byChave in EntradaPadrao, or "" when it has none.</summary>
+    Public Function PegaEntradaPadraoService(byChave As String) As String
+        Dim lRs As New Recordset
+
+        lRs.OpenService("SELECT Dado FROM EntradaPadrao WHERE Chave = " & ValorSQL(byChave, Recordset.TP.Texto), "EntradaPadrao", "GERAL")
+        If lRs.EOF Then Return ""
+        Return glCommander.ValNull(lRs.Fields("Dado"), "")
+    End Function
+
+    ''' <summary>Keeps byDado as the Dado of byChave in EntradaPadrao.</summary>
+    Public Sub GravaEntradaPadraoService(byChave As String, byDado As String)
+        Dim lRs As New Recordset
+        Dim lDado As New Recordset
+
+        lDado.Add("Dado", byDado, Recordset.TP.Texto)
+        lRs.OpenService("SELECT Chave FROM EntradaPadrao WHERE Chave = " & ValorSQL(byChave, Recordset.TP.Texto), "EntradaPadrao", "GERAL")
+        If lRs.EOF Then
+            lDado.Add("Chave", byChave, Recordset.TP.Texto)
+            ExecuteService("INSERT INTO EntradaPadrao " & lDado.Insert(), "GERAL", Guid.NewGuid)
+        Else
+            ExecuteService("UPDATE EntradaPadrao " & lDado.Update() & " WHERE Chave = " & ValorSQL(byChave, Recordset.TP.Texto), "GERAL", Guid.NewGuid)
+        End If
+    End Sub
+
+#End Region
+
+End Module

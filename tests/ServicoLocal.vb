@@ -1,0 +1,65 @@
+Imports System.IO
+Imports System.Net
+Imports System.Net.Sockets
+Imports System.ServiceModel
+
+''' <summary>
+''' Hosts the stand-in service on 127.0.0.1 for the whole test run, with an empty database in a
+''' temporary folder, and points the program's client at it the way FrmLogin does (CarregarURL).
+''' </summary>
+<SetUpFixture>
+Public Class ServicoLocal
+    Private fHost As ServiceHost
+    Private fPasta As String
+    Public Shared Property URL As String
+
+    <OneTimeSetUp>
+    Public Sub Iniciar()
+        Dim lLivre As New TcpListener(IPAddress.Loopback, 0)
+        lLivre.Start()
+        Dim lPorta As Integer = CType(lLivre.LocalEndpoint, IPEndPoint).Port
+        lLivre.Stop()
+        RegistraContratoNoMono()
+        fPasta = Path.Combine(Path.GetTempPath(), "ttv-testes-" & Guid.NewGuid.ToString("N"))
+        Directory.CreateDirectory(fPasta)
+        fHost = Servico.Programa.Iniciar(lPorta, fPasta)
+        URL = "http://127.0.0.1:" & lPorta
+        glCommander.URL = URL
+        glCommander.Path = fPasta
+        CarregarURL(URL & "/servico.svc")
+    End Sub
+
+    ''' <summary>
+    ''' Mono finds the client endpoint's contract by reading every type of every loaded assembly, and
+    ''' the program's assembly holds WPF types that Mono cannot load; so the test process names the
+    ''' contract type for it, as .NET Framework finds it by itself.
+    ''' </summary>
+    Private Shared Sub RegistraContratoNoMono()
+        Dim lAssembly As Reflection.Assembly = GetType(ServiceHost).Assembly
+        Dim lConfigUtil As Type = lAssembly.GetType("System.ServiceModel.Configuration.ConfigUtil")
+        Dim lTipo As Type = lAssembly.GetType("System.ServiceModel.Configuration.NamedConfigType")
+        If lConfigUtil Is Nothing OrElse lTipo Is Nothing Then Return
+        Dim lItem As Object = Activator.CreateInstance(lTipo)
+        lTipo.GetProperty("Name").SetValue(lItem, "CompumateServico.IServico")
+        lTipo.GetProperty("Type").SetValue(lItem, GetType(CompumateServico.IServico))
+        lTipo.GetProperty("Category").SetValue(lItem, 1)
+        Dim lLista As Object = lConfigUtil.GetField("cached_named_config_types", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing)
+        lLista.Add(lItem)
+    End Sub
+
+    <OneTimeTearDown>
+    Public Sub Encerrar()
+        fHost.Close()
+        Try
+            Directory.Delete(fPasta, True)
+        Catch
+        End Try
+    End Sub
+
+    ''' <summary>Empties the tables a test writes, so each test starts from its own rows.</summary>
+    Public Shared Sub Limpar(ParamArray byTabelas As String())
+        For Each lTabela As String In byTabelas
+            ExecuteService("DELETE FROM " & lTabela, "GERAL", Guid.NewGuid, False, False)
+        Next
+    End Sub
+End Class
