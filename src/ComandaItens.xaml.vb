@@ -139,7 +139,7 @@ Public Class ComandaItens
         scpMSG.pbMensagemMSGBOX = "Deseja CANCELAR o item da comanda?" & vbCrLf & sender.DataContext.Item("Produto") & " - " & sender.DataContext.Item("Nome") & vbCrLf & "Quantidade = " & sender.DataContext.Item("Quantidade")
 
         scpMSG.pbTipoMensagemMSGBOX = DialogTypes.TipoMensagemMSGBOX.YesNo
-        scpMSG.pbTipoMensagemMSGBOX = DialogTypes.TipoMensagemIconeMSGBOX.Warning
+        scpMSG.pbTipoMensagemIconeMSGBOX = DialogTypes.TipoMensagemIconeMSGBOX.Warning
 
         If scpMSG.ShowDialog Then
 
@@ -173,7 +173,7 @@ Public Class ComandaItens
                     Dim ComboControle As Double
                     Dim scpMSG1 As New DialogTypes With {.pbMensagemMSGBOX = "Item pertence a um Combo. Todos os itens do Combo serão removidos." & vbCrLf & vbCrLf & "Confirma?", .pbTipoMensagemMSGBOX = DialogTypes.TipoMensagemMSGBOX.YesNo}
 
-                    scpMSG1.pbTipoMensagemMSGBOX = DialogTypes.TipoMensagemIconeMSGBOX.Warning
+                    scpMSG1.pbTipoMensagemIconeMSGBOX = DialogTypes.TipoMensagemIconeMSGBOX.Warning
                     If scpMSG1.ShowDialog Then
                         ComboControle = Rst.Fields("ProdutoComboControle")
                         ' Every row sharing the combo control is selected, the clicked one

@@ -25,7 +25,7 @@ CREATE TABLE cep (Codigo TEXT PRIMARY KEY, Endereco TEXT DEFAULT '', Bairro TEXT
 CREATE TABLE UFREGIAO (Estado TEXT PRIMARY KEY, Regiao INTEGER DEFAULT 0);
 CREATE TABLE Convenio (Codigo INTEGER PRIMARY KEY, Nome TEXT DEFAULT '', PercDesconto REAL DEFAULT 0);
 
-CREATE TABLE Produto (Codigo INTEGER PRIMARY KEY, Nome TEXT DEFAULT '', Unidade TEXT DEFAULT '', Medida TEXT DEFAULT '', BalancaTipo TEXT DEFAULT '', ExPrecoVenda REAL DEFAULT 0, Inativo INTEGER DEFAULT 0);
+CREATE TABLE Produto (Codigo INTEGER PRIMARY KEY, Nome TEXT DEFAULT '', Unidade TEXT DEFAULT '', Medida TEXT DEFAULT '', BalancaTipo TEXT DEFAULT '', ExPrecoVenda REAL DEFAULT 0, EstoqueDiario REAL DEFAULT 0, Inativo INTEGER DEFAULT 0);
 CREATE TABLE ProdutoArquivo (Controle INTEGER PRIMARY KEY, Produto INTEGER DEFAULT 0, Arquivo TEXT DEFAULT '', Tipo INTEGER DEFAULT 0, Item INTEGER DEFAULT 0);
 CREATE TABLE TabelaListaPreco (Lista INTEGER DEFAULT 0, Produto INTEGER DEFAULT 0, Un TEXT DEFAULT '', Preco REAL DEFAULT 0);
 CREATE TABLE ComandaListaPreco (Operador INTEGER DEFAULT 0, Lista INTEGER DEFAULT 0, Produto INTEGER DEFAULT 0, Un TEXT DEFAULT '', Preco REAL DEFAULT 0);
@@ -48,7 +48,7 @@ CREATE TABLE ComandaItemObservacao (Controle INTEGER PRIMARY KEY, ControleComand
 CREATE TABLE ComandaAreaItemObservacao (ControleItemObservacao INTEGER DEFAULT 0, Area TEXT DEFAULT '');
 CREATE TABLE ComandaTeleEntrega (Controle INTEGER PRIMARY KEY, ComandaTeleEntrega INTEGER DEFAULT 0, Cliente INTEGER DEFAULT 0, Nome TEXT DEFAULT '', Endereco INTEGER DEFAULT 0, Observacao TEXT DEFAULT '', Entrega TEXT DEFAULT '', TeleEntrega TEXT DEFAULT '', Adicionais TEXT DEFAULT '', QtdeAdicionais TEXT DEFAULT '', FormaPgto TEXT DEFAULT '', QtdeTeleEntrega INTEGER DEFAULT 0, ValorAdiantamento REAL DEFAULT 0, FormaPgtoAdiantamento INTEGER DEFAULT 0, Origem INTEGER DEFAULT 0, StatusPedido INTEGER DEFAULT 0, TempoPedido INTEGER DEFAULT 0, FreteGratis INTEGER DEFAULT 0, DataEntregar DATETIME, DataTransmissao DATETIME, DataAlt DATETIME, OperadorAlt INTEGER DEFAULT 0);
 CREATE TABLE ComandaVemBuscar (Controle INTEGER PRIMARY KEY, ComandaVemBuscar INTEGER DEFAULT 0, Cliente INTEGER DEFAULT 0, Nome TEXT DEFAULT '', Observacao TEXT DEFAULT '', StatusPedido INTEGER DEFAULT 0, DataEntregar DATETIME, ValorAdiantamento REAL DEFAULT 0, FormaPgtoAdiantamento INTEGER DEFAULT 0);
-CREATE TABLE ComandaCadastro (Codigo INTEGER PRIMARY KEY, Cliente INTEGER DEFAULT 0, HoraEntrada DATETIME);
+CREATE TABLE ComandaCadastro (Codigo INTEGER PRIMARY KEY, Cliente INTEGER DEFAULT 0, HoraEntrada DATETIME, Bloqueada INTEGER DEFAULT 0, MenorIdade INTEGER DEFAULT 0);
 CREATE TABLE ComandaCombo (ProdutoVinculado INTEGER DEFAULT 0, Descricao TEXT DEFAULT '', Quantidade REAL DEFAULT 0, Preco REAL DEFAULT 0, SomarValorSaborAdicionalNoCombo INTEGER DEFAULT 0, FreteGratis INTEGER DEFAULT 0);
 CREATE TABLE ComandaTransferencia (ControleComanda INTEGER DEFAULT 0, ComandaOrigem INTEGER DEFAULT 0, MesaOrigem INTEGER DEFAULT 0);
 CREATE TABLE ComandaHistorico (Controle INTEGER PRIMARY KEY, Comanda INTEGER DEFAULT 0, Produto INTEGER DEFAULT 0, Quantidade REAL DEFAULT 0, ValorUnitario REAL DEFAULT 0, Data DATETIME, Cliente INTEGER DEFAULT 0);
@@ -64,3 +64,7 @@ CREATE TABLE TituloParcelas (Controle INTEGER PRIMARY KEY, ControleTitulo INTEGE
 CREATE TABLE TouchTerminalConfig (Terminal INTEGER DEFAULT 0, Chave TEXT DEFAULT '', Dado TEXT DEFAULT '', PRIMARY KEY (Terminal, Chave));
 -- Shared default entries, one row per key (PegaEntradaPadraoService, GravaEntradaPadraoService).
 CREATE TABLE EntradaPadrao (Chave TEXT PRIMARY KEY, Dado TEXT DEFAULT '');
+-- Barcodes of the products (BuscaProdutoBarra).
+CREATE TABLE ProdutoBarra (Barra TEXT PRIMARY KEY, Produto INTEGER DEFAULT 0);
+-- Items cancelled from comandas, kept before they are deleted (GravaHistoricoCancelamento).
+CREATE TABLE ComandaHistoricoCancelamento (Controle INTEGER PRIMARY KEY, ControleComanda INTEGER DEFAULT 0, Comanda INTEGER DEFAULT 0, Mesa INTEGER DEFAULT 0, Produto INTEGER DEFAULT 0, Quantidade REAL DEFAULT 0, ValorUnitario REAL DEFAULT 0, Vendedor INTEGER DEFAULT 0, Data DATETIME, DataAlt DATETIME, OperadorAlt INTEGER DEFAULT 0);
