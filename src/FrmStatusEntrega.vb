@@ -1,6 +1,5 @@
 Public Class FrmStatusEntrega
 
-    Private ReadOnly fToast As New Toast.Toast
     Private fNumComanda As Double
     Private fStatusInicial As Status
     Private fTipoComanda As TipoComanda
@@ -258,8 +257,9 @@ Public Class FrmStatusEntrega
             lsMSG = "Ocorreu um erro ao tentar alterar o status da comanda " & fComanda.GetSetNumComanda & " para " & CInt(fComanda.GetSetStatus)
         End If
 
-        ' The toast goes on another form's grid because this window closes straight away.
-        MSGToastJanela(pbFormMesaItens.myGrid, fToast, lsMSG, CType(0, Toast.Toast.ToastDuration), 36, 650, 120, New System.Windows.Thickness(0, 0, 0, 10))
+        ' The toast goes on another form's grid because this window closes straight away. It is made
+        ' here, so that the form holds no WPF field and loads where WPF is not there.
+        MSGToastJanela(pbFormMesaItens.myGrid, New Toast.Toast, lsMSG, CType(0, Toast.Toast.ToastDuration), 36, 650, 120, New System.Windows.Thickness(0, 0, 0, 10))
         Me.Close()
         Exit Sub
 

@@ -199,7 +199,7 @@ Module Module1
     End Function
 
     ''' <summary>byValor written into SQL by its TP, the way Recordset.Add writes it.</summary>
-    Private Function ValorSQL(byValor As Object, byTipo As Recordset.TP) As String
+    Public Function ValorSQL(byValor As Object, byTipo As Recordset.TP) As String
         Dim lValor As New Recordset
         lValor.Add("V", byValor, byTipo)
         Return Mid(lValor.Update(), Len("SET V = ") + 1)
@@ -373,6 +373,26 @@ Module Module1
             ExecuteService("UPDATE EntradaPadrao " & lDado.Update() & " WHERE Chave = " & ValorSQL(byChave, Recordset.TP.Texto), "GERAL", Guid.NewGuid)
         End If
     End Sub
+
+#End Region
+
+#Region "Permissões"
+
+    ''' <summary>
+    ''' True when the logged operator may cancel items (and, through this same right, open the
+    ''' settings and confirm or refuse website orders): character 30 of Operador.PERMITIR, or
+    ''' character 6 where PERMITIR is shorter, as FrmSenha checks "CANCELAR ITEM".
+    ''' </summary>
+    Public Function OperadorPodeExcluirItem() As Boolean
+        Dim lRs As New Recordset
+        Dim lPermitir As String
+
+        lRs.OpenService("SELECT PERMITIR FROM Operador WHERE Codigo = " & ValorSQL(glCommander.Operador, Recordset.TP.Numerico), "Operador", "GERAL")
+        If lRs.EOF Then Return False
+        lPermitir = glCommander.ValNull(lRs.Fields("PERMITIR"), "")
+        If Mid(lPermitir, 30, 1) = "" Then Return Mid(lPermitir, 6, 1) = "1"
+        Return Mid(lPermitir, 30, 1) <> "0"
+    End Function
 
 #End Region
 

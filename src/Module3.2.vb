@@ -183,6 +183,29 @@ Partial Module Module3
 
     End Function
 
+    ''' <summary>
+    ''' The next pay-and-take comanda number, byInicial at least: the one after the last number
+    ''' handed out (kept in EntradaPadrao), passing numbers that still have items in Comanda. The
+    ''' number returned is kept as the last one, so each ticket of a sequence gets its own.
+    ''' </summary>
+    Public Function BuscaProximaComandaPaguePegue(byInicial As Double) As Double
+        Dim rs As New Recordset
+        Dim lComanda As Double = glCommander.ValNull(PegaEntradaPadraoService("ComandaPROXIMACOMANDAPAGUEPEGUE"), "**") + 1
+
+        If lComanda < byInicial Then lComanda = byInicial
+        If lComanda < 1 Then lComanda = 1
+
+        Do
+            rs.OpenService("SELECT Comanda FROM Comanda WHERE Comanda = " & ValorSQL(lComanda, Recordset.TP.Numerico), "Comanda")
+            If rs.EOF Then Exit Do
+            lComanda += 1
+        Loop
+
+        GravaEntradaPadraoService("ComandaPROXIMACOMANDAPAGUEPEGUE", lComanda)
+
+        Return lComanda
+    End Function
+
     Public Function VerificaTeleEntrega(byComanda As Double) As Boolean
         Dim rsTele As New Recordset
 

@@ -9,6 +9,15 @@ Imports System.Globalization
 Partial Module Module3
 
     ''' <summary>
+    ''' The value of an item line of Comanda in SQL, as the tickets total it: the unpaid quantity
+    ''' times the unit price plus the extras of one unit (joined by pbSqlJoinAdicionais).
+    ''' </summary>
+    Public Const pbSqlValorItem As String = "(Comanda.Quantidade - Comanda.QuantidadePaga) * (Comanda.ValorUnitario + ISNULL(ItemAdicionais.Valor, 0))"
+
+    ''' <summary>The extras of one unit of each item line (ValorSomSub × Qtde), for pbSqlValorItem.</summary>
+    Public Const pbSqlJoinAdicionais As String = "LEFT JOIN (SELECT ControleComanda, SUM(ValorSomSub * Qtde) AS Valor FROM ComandaItemObservacao GROUP BY ControleComanda) ItemAdicionais ON ItemAdicionais.ControleComanda = Comanda.Controle "
+
+    ''' <summary>
     ''' Builds the ESC/POS text for one pickup order and sector. If no row matches the filters, only
     ''' a single vbNewLine is returned.
     ''' </summary>
@@ -380,6 +389,30 @@ Partial Module Module3
 
         End If
 
+    End Function
+
+    ''' <summary>
+    ''' What the items of byComanda are worth, each line as pbSqlValorItem values it; bySetor other
+    ''' than 0 counts only the products of that sector on this terminal.
+    ''' </summary>
+    Public Function RetornaValorTotalComandaTeleEntrega(ByVal bySetor As Integer, ByVal byComanda As Double) As Double
+        Dim rs As New Recordset
+        Dim lsSQL As String
+
+        lsSQL = "SELECT SUM(" & pbSqlValorItem & ") AS Total FROM Comanda " & pbSqlJoinAdicionais
+        lsSQL &= "WHERE Comanda.Comanda = " & ValorSQL(byComanda, Recordset.TP.Numerico)
+        If bySetor <> 0 Then
+            lsSQL &= " AND Comanda.Produto IN (SELECT Produto FROM TouchSetorProduto WHERE Terminal = " & ValorSQL(glTerminal, Recordset.TP.Numerico) & " AND Setor = " & ValorSQL(bySetor, Recordset.TP.Numerico) & ")"
+        End If
+        rs.OpenService(lsSQL, "Comanda")
+        If rs.EOF Then Return 0
+
+        Return glCommander.ValNull(rs.Fields("Total"), "**")
+    End Function
+
+    ''' <summary>What the items of the comanda on screen (pbComanda) are worth.</summary>
+    Public Function RetornaValorTotalComanda() As Double
+        Return RetornaValorTotalComandaTeleEntrega(0, pbComanda)
     End Function
 
 End Module

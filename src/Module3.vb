@@ -24,6 +24,7 @@ Partial Module Module3
     Public pbPrintObs As String
     Public pbPrintDataHora As String
     Public pbPrintSetor As Integer
+    Private fStrDebug As String
 
     Public Sub CopiaImagensProdutoArquivo(Optional byObj As Object = Nothing)
         Dim lo As New CentralCompumate.Net.Recordset
@@ -92,7 +93,7 @@ Partial Module Module3
 
     End Sub
 
-    Public Function CentralizarTexto(Texto As String, TamLinha As Integer, Optional CFixo_se_vazio As Boolean = False) As String
+    Public Function CentralizarTexto(Texto As String, Optional TamLinha As Integer = 48, Optional CFixo_se_vazio As Boolean = False) As String
         ' Blank text gives "", or a full line of spaces when CFixo_se_vazio is set.
         If Len(Trim(Texto)) = 0 Then
             CentralizarTexto = ""
@@ -394,10 +395,10 @@ Partial Module Module3
     End Function
 
     Public Function Justifica(byParagrafo As String,
-            byNumeroColunas As Integer,
-            byEspacoPrimeiraLinha As Integer,
-            byQtdePalavrasNaoJustifica As Integer,
-            byQtdeEspacosComecoLinhas As Integer,
+            Optional byNumeroColunas As Integer = 48,
+            Optional byEspacoPrimeiraLinha As Integer = 0,
+            Optional byQtdePalavrasNaoJustifica As Integer = 0,
+            Optional byQtdeEspacosComecoLinhas As Integer = 0,
             Optional byValorUnitario As String = "") As String
         Dim fParagrafo As String = ""
         Dim UltimoParagrafo As String = ""

@@ -11,8 +11,6 @@ Module ModuloSite
 
         OpenService(Rst, Sql, "ComandaTeleEntrega", "GERAL", False, True, 0)
 
-        Dim RstAtualiza As New CentralCompumate.Net.Recordset
-
         If Not Rst.EOF Then
             IniciaSomBackGroundPedidoSite()
             PlayBackgroundSoundFile("toque.wav", AudioPlayMode.BackgroundLoop, 3)
@@ -20,35 +18,59 @@ Module ModuloSite
 
         While Not Rst.EOF
             If Rst("Comanda") > 0 Then
-                'Se não sair a porcaria do pedido muda pra não dar erro no visual cliente
-                RstAtualiza.Clear()
-                RstAtualiza.Add("StatusPedido", 20, CentralCompumate.Net.Recordset.TP.Integer)
-                RstAtualiza.Add("TempoPedido", glTempoMedioProducao, CentralCompumate.Net.Recordset.TP.Integer)
-                RstAtualiza.Add("QtdeTeleEntrega", 1, CentralCompumate.Net.Recordset.TP.Integer)
-                glCommander.AtribuirDataOperador(RstAtualiza)
-
-                Service.ExecuteService("UPDATE ComandaTeleEntrega " & RstAtualiza.Update(False) & " WHERE ComandateleEntrega = " & Rst("Comanda"), "GERAL", Guid.NewGuid, False, True)
-
-                Dim tipoComanda As New ComandaTipo
-                tipoComanda.TeleEntrega = Rst("Comanda")
-                tipoComanda.VemBuscar = 0
-
-                If glImprimirComandaTCPIP Then
-                    Module2.ImprimirProducao_ImpressoraIP(Rst("Comanda"), Rst("Comanda"), 0, False, 0)
-                End If
-
-                RstAtualiza.Clear()
-                RstAtualiza.Add("Encerrada", 1, CentralCompumate.Net.Recordset.TP.Char)
-                RstAtualiza.Add("Enviado", 1, CentralCompumate.Net.Recordset.TP.Char)
-                RstAtualiza.Add("Status", 20, CentralCompumate.Net.Recordset.TP.Char)
-                glCommander.AtribuirDataOperador(RstAtualiza)
-
-                Service.ExecuteService("UPDATE Comanda " & RstAtualiza.Update(False) & " WHERE Comanda = " & Rst("Comanda"), "GERAL", Guid.NewGuid, False, True)
+                AceitarPedido(Rst("Comanda"))
 
                 Threading.Thread.Sleep(1000)
             End If
             Rst.MoveNext()
         End While
+    End Sub
+
+    ''' <summary>
+    ''' Confirms the website order byComanda: the order is confirmed (StatusPedido 20) with the
+    ''' usual preparation time, its kitchen tickets are printed and its items are closed and sent
+    ''' (Status 20). The automatic acceptance and SiteItens both confirm through here.
+    ''' </summary>
+    Public Sub AceitarPedido(byComanda As Double)
+        Dim RstAtualiza As New CentralCompumate.Net.Recordset
+
+        'Se não sair a porcaria do pedido muda pra não dar erro no visual cliente
+        RstAtualiza.Clear()
+        RstAtualiza.Add("StatusPedido", 20, CentralCompumate.Net.Recordset.TP.Integer)
+        RstAtualiza.Add("TempoPedido", glTempoMedioProducao, CentralCompumate.Net.Recordset.TP.Integer)
+        RstAtualiza.Add("QtdeTeleEntrega", 1, CentralCompumate.Net.Recordset.TP.Integer)
+        glCommander.AtribuirDataOperador(RstAtualiza)
+
+        Service.ExecuteService("UPDATE ComandaTeleEntrega " & RstAtualiza.Update(False) & " WHERE ComandateleEntrega = " & byComanda, "GERAL", Guid.NewGuid, False, True)
+
+        Dim tipoComanda As New ComandaTipo
+        tipoComanda.TeleEntrega = byComanda
+        tipoComanda.VemBuscar = 0
+
+        If glImprimirComandaTCPIP Then
+            Imprimir_Comanda_Setor_TCPIP(byComanda, byComanda, 0, False, 0)
+        End If
+
+        RstAtualiza.Clear()
+        RstAtualiza.Add("Encerrada", 1, CentralCompumate.Net.Recordset.TP.Char)
+        RstAtualiza.Add("Enviado", 1, CentralCompumate.Net.Recordset.TP.Char)
+        RstAtualiza.Add("Status", 20, CentralCompumate.Net.Recordset.TP.Char)
+        glCommander.AtribuirDataOperador(RstAtualiza)
+
+        Service.ExecuteService("UPDATE Comanda " & RstAtualiza.Update(False) & " WHERE Comanda = " & byComanda, "GERAL", Guid.NewGuid, False, True)
+    End Sub
+
+    ''' <summary>
+    ''' Refuses the website order byComanda (StatusPedido 10). Its items stay on the comanda until
+    ''' the comanda is cancelled.
+    ''' </summary>
+    Public Sub RecusarPedido(byComanda As Double)
+        Dim RstAtualiza As New CentralCompumate.Net.Recordset
+
+        RstAtualiza.Add("StatusPedido", Enums.StatusPedido.Recusado, CentralCompumate.Net.Recordset.TP.Integer)
+        glCommander.AtribuirDataOperador(RstAtualiza)
+
+        Service.ExecuteService("UPDATE ComandaTeleEntrega " & RstAtualiza.Update(False) & " WHERE ComandaTeleEntrega = " & ValorSQL(byComanda, CentralCompumate.Net.Recordset.TP.Numerico), "GERAL", Guid.NewGuid, False, True)
     End Sub
 
     Private Sub IniciaSomBackGroundPedidoSite()

@@ -12,7 +12,6 @@ Module ModuloToast
 
     Private fGrid As System.Windows.Controls.Grid
     Private fToast As New Toast.Toast
-    Private fStrDebug As String
 
     Public Sub MSGToast(byToast As Toast.Toast, byMSG As String, byDuration As Toast.Toast.ToastDuration, byFontSize As Integer, byWidth As Integer, byMargin As Thickness, Optional byHeight As Integer = 0)
         fToast = byToast

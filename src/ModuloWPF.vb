@@ -128,4 +128,7 @@ Module ModuloWPF
         glCliente = 0
     End Sub
 
+    ''' <summary>The open MesaItens window, where FrmStatusEntrega shows its notice.</summary>
+    Public pbFormMesaItens As MesaItens
+
 End Module

@@ -6,7 +6,7 @@ Module MyExtensions
     ''' returns False instead of throwing.
     ''' </summary>
     <System.Runtime.CompilerServices.Extension()>
-    Public Function OpenService(ByVal tbl As Recordset, ByVal source As String, ByVal table As String, ByVal database As String, Optional ByVal waitCursor As Boolean = False, Optional ByVal msg As Boolean = True, Optional ByVal byTimeOut As Integer = 0) As Boolean
+    Public Function OpenService(ByVal tbl As Recordset, ByVal source As String, ByVal table As String, Optional ByVal database As String = "GERAL", Optional ByVal waitCursor As Boolean = False, Optional ByVal msg As Boolean = True, Optional ByVal byTimeOut As Integer = 0) As Boolean
         Try
             If waitCursor Then System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
             Dim byRetorno(-1) As Byte
@@ -51,7 +51,7 @@ Module MyExtensions
     ''' unchanged if the call throws.
     ''' </summary>
     <System.Runtime.CompilerServices.Extension()>
-    Public Sub OpenServicePAGE(ByVal tbl As Recordset, ByVal source As String, ByVal table As String, ByVal database As String, ByVal page As Long, ByVal qtde As Long, ByRef byRowCount As Long, Optional ByVal bySqlCount As String = "")
+    Public Sub OpenServicePAGE(ByVal tbl As Recordset, ByVal source As String, ByVal table As String, Optional ByVal database As String = "GERAL", Optional ByVal page As Long = 0, Optional ByVal qtde As Long = 0, Optional ByRef byRowCount As Long = 0, Optional ByVal bySqlCount As String = "")
         Try
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
             Dim byRetorno = Service.glServico.OpenClientPage(Service.Username, Service.Password, 0, Guid.NewGuid, source, table, database, 0, page, qtde, byRowCount, bySqlCount)
