@@ -154,6 +154,186 @@ Partial Module Module3
 
 #End Region
 
+#Region "Relatórios gerenciais na impressora geral"
+
+    ''' <summary>
+    ''' Prints the open tables, each with its number of comandas and what they are worth, and the
+    ''' total, on the general printer.
+    ''' </summary>
+    Public Sub Imprimir_Relatorio_Gerencial_Mesas_Abertas(ByVal byTerminal As Double)
+        Dim rs As New Recordset
+        Dim lsImpressao As String = ""
+        Dim lnTotal As Double = 0
+
+        rs.OpenService("SELECT Comanda.Mesa, COUNT(DISTINCT Comanda.Comanda) AS Comandas, SUM(" & pbSqlValorItem & ") AS Total " &
+                       "FROM Comanda " & pbSqlJoinAdicionais &
+                       "WHERE Comanda.Mesa > 0 GROUP BY Comanda.Mesa ORDER BY Comanda.Mesa", "Comanda")
+        If rs.EOF Then
+            ExibeMensagem("Nenhuma mesa aberta!", TipoMensagemMSGBOX.OK, TipoMensagemIconeMSGBOX.Informacao)
+            Exit Sub
+        End If
+
+        lsImpressao &= MontaTituloRelatorioGerencial("MESAS ABERTAS")
+        Do While Not rs.EOF
+            lsImpressao &= MontaLinhaValorRelatorioGerencial("MESA: " & rs.Fields("Mesa") & " - " & rs.Fields("Comandas") & " COMANDA(S)", rs.Fields("Total"))
+            lnTotal += rs.Fields("Total")
+            rs.MoveNext()
+        Loop
+        lsImpressao &= MontaTotalRelatorioGerencial(lnTotal)
+        lsImpressao &= MontaRodapeImpressaoTCPIP(Now, 0, byTerminal)
+
+        ImprimirImpressoraGeral(lsImpressao)
+    End Sub
+
+    ''' <summary>
+    ''' Prints the items of table byMesa, comanda by comanda (only comanda byComanda when it is not 0),
+    ''' with their extras and values and the total, on the general printer, for checking.
+    ''' </summary>
+    Public Sub Imprimir_Gerencial_Conferencia_Comanda_Mesa(ByVal byTerminal As Double, ByVal byMesa As Integer, ByVal byComanda As Double)
+        Dim rs As New Recordset
+        Dim rsAdicionais As New Recordset
+        Dim lsFiltro As String
+        Dim lsImpressao As String = ""
+        Dim lsAdicionais As String
+        Dim lnComanda As Double = -1
+        Dim lnTotal As Double = 0
+
+        lsFiltro = "WHERE Comanda.Mesa = " & ValorSQL(byMesa, Recordset.TP.Numerico) & " "
+        If byComanda <> 0 Then lsFiltro &= "AND Comanda.Comanda = " & ValorSQL(byComanda, Recordset.TP.Numerico) & " "
+
+        rs.OpenService("SELECT Comanda.Controle, Comanda.Comanda, Comanda.Mesa, Produto.Nome AS Item, Comanda.Quantidade - Comanda.QuantidadePaga AS Quantidade, " &
+                       "Comanda.ValorUnitario, " & pbSqlValorItem & " AS Valor, Comanda.Observacao " &
+                       "FROM Comanda INNER JOIN Produto ON Produto.Codigo = Comanda.Produto " & pbSqlJoinAdicionais &
+                       lsFiltro & "ORDER BY Comanda.Comanda, Comanda.Controle", "Comanda")
+        If rs.EOF Then
+            ExibeMensagem("Mesa " & byMesa & " sem comandas abertas!", TipoMensagemMSGBOX.OK, TipoMensagemIconeMSGBOX.Informacao)
+            Exit Sub
+        End If
+
+        ' The extras of the items, written as the tickets write them: "2 x Nome" for flavours and
+        ' counted extras (Tipo 1 and 2), the name alone for the others.
+        rsAdicionais.OpenService("SELECT ComandaItemObservacao.ControleComanda, TouchObservacao.Nome, ComandaItemObservacao.Tipo, ComandaItemObservacao.Qtde " &
+                                 "FROM ComandaItemObservacao " &
+                                 "INNER JOIN TouchObservacao ON TouchObservacao.Codigo = ComandaItemObservacao.ObservacaoCodigo " &
+                                 "INNER JOIN Comanda ON Comanda.Controle = ComandaItemObservacao.ControleComanda " &
+                                 lsFiltro & "ORDER BY ComandaItemObservacao.Controle", "ComandaItemObservacao")
+
+        lsImpressao &= MontaTituloRelatorioGerencial("CONFERENCIA DE MESA")
+        Do While Not rs.EOF
+            If rs.Fields("Comanda") <> lnComanda Then
+                lnComanda = rs.Fields("Comanda")
+                lsImpressao &= MontaCabecalhoImpressaoTCPIP(rs.Fields("Mesa"), lnComanda)
+            End If
+
+            lsAdicionais = ""
+            For Each lAdicional As DataRow In rsAdicionais.DataTable.Select("ControleComanda = " & rs.Fields("Controle"))
+                If lsAdicionais <> "" Then lsAdicionais &= ", "
+                If lAdicional("Tipo") = 1 Or lAdicional("Tipo") = 2 Then lsAdicionais &= CInt(lAdicional("Qtde")) & " x "
+                lsAdicionais &= lAdicional("Nome")
+            Next
+
+            ' Passing the comanda as byComandaTeleEntrega prints the values, as on the conference
+            ' of a delivery.
+            lsImpressao &= MontaAdicionaisObservacaoImpressaoTCPIP(rs.Fields("Quantidade"), rs.Fields("Item"), Len(rs.Fields("Quantidade").ToString) + 3, lsAdicionais, glCommander.ValNull(rs.Fields("Observacao"), ""), rs.RecordCount, 37, rs.Fields("Valor"), lnComanda, 0, "", True, rs.Fields("ValorUnitario"))
+            lnTotal += rs.Fields("Valor")
+            rs.MoveNext()
+        Loop
+        lsImpressao &= MontaTotalRelatorioGerencial(lnTotal)
+        lsImpressao &= MontaRodapeImpressaoTCPIP(Now, 0, byTerminal)
+
+        ImprimirImpressoraGeral(lsImpressao)
+    End Sub
+
+    ''' <summary>
+    ''' Prints the items transferred between tables (ComandaTransferencia): for each table and
+    ''' comanda they came from and went to, the items, on the general printer.
+    ''' </summary>
+    Public Sub Imprimir_Gerencial_Transferencias(ByVal byTerminal As Double)
+        Dim rs As New Recordset
+        Dim lsImpressao As String = ""
+        Dim lsTransferencia As String
+        Dim lsTransferenciaAnterior As String = ""
+
+        rs.OpenService("SELECT ComandaTransferencia.MesaOrigem, ComandaTransferencia.ComandaOrigem, Comanda.Mesa, Comanda.Comanda, " &
+                       "Produto.Nome AS Item, Comanda.Quantidade - Comanda.QuantidadePaga AS Quantidade " &
+                       "FROM ComandaTransferencia " &
+                       "INNER JOIN Comanda ON Comanda.Controle = ComandaTransferencia.ControleComanda " &
+                       "INNER JOIN Produto ON Produto.Codigo = Comanda.Produto " &
+                       "ORDER BY ComandaTransferencia.MesaOrigem, ComandaTransferencia.ComandaOrigem, Comanda.Mesa, Comanda.Comanda, Comanda.Controle", "ComandaTransferencia")
+        If rs.EOF Then
+            ExibeMensagem("Nenhuma transferência entre mesas!", TipoMensagemMSGBOX.OK, TipoMensagemIconeMSGBOX.Informacao)
+            Exit Sub
+        End If
+
+        lsImpressao &= MontaTituloRelatorioGerencial("TRANSFERENCIAS")
+        Do While Not rs.EOF
+            lsTransferencia = "MESA " & rs.Fields("MesaOrigem") & " COMANDA " & rs.Fields("ComandaOrigem") & " >> MESA " & rs.Fields("Mesa") & " COMANDA " & rs.Fields("Comanda")
+            If lsTransferencia <> lsTransferenciaAnterior Then
+                If lsTransferenciaAnterior <> "" Then lsImpressao &= StrDup(48, "-") & vbCrLf
+                lsImpressao &= MudaFonte_ESC_POS(Justifica(lsTransferencia), True) & vbCrLf
+                lsTransferenciaAnterior = lsTransferencia
+            End If
+            lsImpressao &= Justifica(rs.Fields("Quantidade") & " x " & rs.Fields("Item")) & vbCrLf
+            rs.MoveNext()
+        Loop
+        lsImpressao &= StrDup(48, "-") & vbCrLf
+        lsImpressao &= MontaRodapeImpressaoTCPIP(Now, 0, byTerminal)
+
+        ImprimirImpressoraGeral(lsImpressao)
+    End Sub
+
+    ''' <summary>The header of a management print-out: the lines to advance and the title, large.</summary>
+    Private Function MontaTituloRelatorioGerencial(ByVal byTitulo As String) As String
+        Dim STR As String = ""
+
+        For i As Integer = 1 To glAvancarCabecalhoLinhas
+            STR &= vbCrLf
+        Next
+        STR &= StrDup(48, "-") & vbCrLf
+        STR &= MudaFonte_ESC_POS(CentralizarTexto(byTitulo, 24), True, True, True) & vbCrLf
+        STR &= StrDup(48, "-") & vbCrLf
+
+        Return STR
+    End Function
+
+    ''' <summary>A line of a management print-out with its value at the end of the 48 columns; no value for glUF "SC".</summary>
+    Private Function MontaLinhaValorRelatorioGerencial(ByVal byTexto As String, ByVal byValor As Double) As String
+        If glUF = "SC" Then Return Justifica(byTexto) & vbCrLf
+
+        Return Justifica(byTexto, 37, 0, 0, 0, "R$ " & Format(byValor, "#,##0.00")) & vbCrLf
+    End Function
+
+    ''' <summary>The total of a management print-out, large; none for glUF "SC".</summary>
+    Private Function MontaTotalRelatorioGerencial(ByVal byTotal As Double) As String
+        Dim STR As String = StrDup(48, "-") & vbCrLf
+
+        If glUF <> "SC" Then
+            STR &= MudaFonte_ESC_POS(CentralizarTexto("TOTAL: R$ " & Format(byTotal, "#,##0.00"), 48), True, True) & vbCrLf
+            STR &= StrDup(48, "-") & vbCrLf
+        End If
+
+        Return STR
+    End Function
+
+    ''' <summary>
+    ''' Sends a print-out to the general printer (the TouchSetorProducao sector glImpressoraGeral), as
+    ''' the conference tickets go; a failure is shown with the printer's address.
+    ''' </summary>
+    Private Sub ImprimirImpressoraGeral(ByVal byImpressao As String)
+        Dim rst As New Recordset
+
+        rst.OpenService("SELECT ISNULL(IP, '') AS IP, ISNULL(Porta, 0) AS Porta, ISNULL(MarcaModelo, '') AS MarcaModelo, Codigo AS Setor FROM TouchSetorProducao WHERE Codigo = " & ValorSQL(glImpressoraGeral, Recordset.TP.Numerico), "TouchSetorProducao")
+        If rst.EOF OrElse rst.Fields("IP") = "" OrElse Not glImprimirComandaTCPIP Then Exit Sub
+
+        Dim MsgImpressao As String = Imprimir_TCPIP(rst.Fields("MarcaModelo"), rst.Fields("IP"), rst.Fields("Porta"), byImpressao)
+        If MsgImpressao <> "" Then
+            ExibeMensagem(MsgImpressao & vbCrLf & "IP: " & rst.Fields("IP") & ":" & rst.Fields("Porta") & vbCrLf &
+                          "Marca/Modelo: " & rst.Fields("MarcaModelo") & vbCrLf & "Setor: " & rst.Fields("Setor"), TipoMensagemMSGBOX.OK, TipoMensagemIconeMSGBOX.Informacao)
+        End If
+    End Sub
+
+#End Region
+
 #Region "Impressao TCPIP itens de comanda ESC_POS"
     Public Function MontaImpressao_ImpressoraTCPIP_TICKET(ByVal byMarcaModelo As String, ByVal byLayout As String) As String
         'byLayout = Itens de comanda sem montar o logotipo do estabelecimento

@@ -474,15 +474,13 @@ Partial Module Module3
 
                 ReDim Preserve espacos(UBound(espacos) + 1)
 
-                If byValorUnitario <> "" Then
-                    If y = 0 Then
-                        ' Only the first line gets the value, placed so it ends at column 48. With
-                        ' 38 columns and "12,50", 48-38-5 leaves 5 spaces.
-                        espacos(y) = StrDup(byQtdeEspacosComecoLinhas, " ") _
+                If byValorUnitario <> "" And y = 0 Then
+                    ' Only the first line gets the value, placed so it ends at column 48. With
+                    ' 38 columns and "12,50", 48-38-5 leaves 5 spaces.
+                    espacos(y) = StrDup(byQtdeEspacosComecoLinhas, " ") _
                     & fParagrafo _
                     & StrDup(48 - byNumeroColunas - Len(byValorUnitario), " ") _
                     & byValorUnitario & vbCrLf
-                    End If
                 Else
                     espacos(y) = StrDup(byQtdeEspacosComecoLinhas, " ") & fParagrafo & vbCrLf
                 End If

@@ -61,16 +61,22 @@ Module ModuloSite
     End Sub
 
     ''' <summary>
-    ''' Refuses the website order byComanda (StatusPedido 10). Its items stay on the comanda until
-    ''' the comanda is cancelled.
+    ''' Refuses the website order byComanda (StatusPedido 10): its items are closed as cancelled
+    ''' (Status 200), so that neither the kitchen nor the automatic acceptance takes them.
     ''' </summary>
     Public Sub RecusarPedido(byComanda As Double)
         Dim RstAtualiza As New CentralCompumate.Net.Recordset
+        Dim lsComanda As String = ValorSQL(byComanda, CentralCompumate.Net.Recordset.TP.Numerico)
 
         RstAtualiza.Add("StatusPedido", Enums.StatusPedido.Recusado, CentralCompumate.Net.Recordset.TP.Integer)
         glCommander.AtribuirDataOperador(RstAtualiza)
+        Service.ExecuteService("UPDATE ComandaTeleEntrega " & RstAtualiza.Update(False) & " WHERE ComandaTeleEntrega = " & lsComanda, "GERAL", Guid.NewGuid, False, True)
 
-        Service.ExecuteService("UPDATE ComandaTeleEntrega " & RstAtualiza.Update(False) & " WHERE ComandaTeleEntrega = " & ValorSQL(byComanda, CentralCompumate.Net.Recordset.TP.Numerico), "GERAL", Guid.NewGuid, False, True)
+        RstAtualiza.Clear()
+        RstAtualiza.Add("Encerrada", 1, CentralCompumate.Net.Recordset.TP.Integer)
+        RstAtualiza.Add("Status", Enums.StatusComanda.Cancelado, CentralCompumate.Net.Recordset.TP.Integer)
+        glCommander.AtribuirDataOperador(RstAtualiza)
+        Service.ExecuteService("UPDATE Comanda " & RstAtualiza.Update(False) & " WHERE Comanda = " & lsComanda, "GERAL", Guid.NewGuid, False, True)
     End Sub
 
     Private Sub IniciaSomBackGroundPedidoSite()
