@@ -123,7 +123,7 @@ Public Class FrmLogin
 
     End Function
 
-    Private Sub CriaConexaoINI()
+    Friend Shared Sub CriaConexaoINI()
         Dim URL As String
 
         URL = GetSetting(Process.GetCurrentProcess.ProcessName, "Conexao", "ConexaoURL", "")
