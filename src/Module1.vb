@@ -376,4 +376,67 @@ Module Module1
 
 #End Region
 
+#Region "Cliente, tele-entrega e vem buscar"
+
+    ''' <summary>
+    ''' The next number for a delivery or pickup comanda: one above the highest number any comanda,
+    ''' open or closed, or any delivery or pickup order has used; 0 when it cannot be read.
+    ''' </summary>
+    Public Function BuscaProximaComandaTeleEntrega() As Double
+        Dim lRs As New Recordset
+
+        lRs.OpenService("SELECT MAX(Numero) AS Ultima FROM (" &
+                        "SELECT MAX(Comanda) AS Numero FROM Comanda " &
+                        "UNION ALL SELECT MAX(Comanda) FROM ComandaHistorico " &
+                        "UNION ALL SELECT MAX(ComandaTeleEntrega) FROM ComandaTeleEntrega " &
+                        "UNION ALL SELECT MAX(ComandaVemBuscar) FROM ComandaVemBuscar) Numeros", "Comanda", "GERAL")
+        If lRs.EOF Then Return 0
+        Return glCommander.ValNull(lRs.Fields("Ultima"), "**") + 1
+    End Function
+
+    ''' <summary>
+    ''' Checks the check digits of a CNPJ (byTipo 0) or a CPF (byTipo 1), given with or without its
+    ''' punctuation. A document with no digits (not given) passes; a wrong one is told and refused.
+    ''' </summary>
+    Public Function VerificaCGC_CPF(byTipo As Integer, byDocumento As String) As Boolean
+        Dim lDigitos As String = glCommander.SoNumeros(byDocumento, "")
+        Dim lTamanho As Integer = If(byTipo = 0, 14, 11)
+        Dim lValido As Boolean
+
+        If lDigitos = "" Then Return True
+
+        ' All digits equal (000.000.000-00 ...) pass the sums but are no document.
+        If lDigitos.Length = lTamanho AndAlso lDigitos.Distinct.Count > 1 Then
+            lValido = DigitoVerificador(Left(lDigitos, lTamanho - 2), byTipo) = Mid(lDigitos, lTamanho - 1, 1) AndAlso
+                      DigitoVerificador(Left(lDigitos, lTamanho - 1), byTipo) = Right(lDigitos, 1)
+        End If
+
+        If Not lValido Then
+            ExibeMensagem(If(byTipo = 0, "CNPJ", "CPF") & " inválido!", DialogTypes.TipoMensagemMSGBOX.OK, DialogTypes.TipoMensagemIconeMSGBOX.Critical)
+        End If
+        Return lValido
+    End Function
+
+    ''' <summary>
+    ''' The check digit that follows byNumero: the sum of each digit times its weight (2, 3, ...
+    ''' from the right; for a CNPJ the weights go back to 2 after 9), and 11 less the sum's
+    ''' remainder of 11, or 0 when that gives 10 or 11.
+    ''' </summary>
+    Private Function DigitoVerificador(byNumero As String, byTipo As Integer) As String
+        Dim lSoma As Integer
+        Dim lPeso As Integer = 2
+
+        For i As Integer = byNumero.Length To 1 Step -1
+            lSoma += Val(Mid(byNumero, i, 1)) * lPeso
+            lPeso += 1
+            If byTipo = 0 AndAlso lPeso > 9 Then lPeso = 2
+        Next
+
+        Dim lDigito As Integer = 11 - lSoma Mod 11
+        If lDigito >= 10 Then lDigito = 0
+        Return lDigito.ToString
+    End Function
+
+#End Region
+
 End Module
