@@ -376,4 +376,42 @@ Module Module1
 
 #End Region
 
+#Region "Telas de produção, balcão e configurações"
+
+    ''' <summary>This terminal's rows (Chave, Dado) of TouchTerminalConfig, as ConfiguracaoRetaguarda edits them.</summary>
+    Public Function CarregaTabelaConfiguracaoRetaguarda() As DataTable
+        Dim lRs As New Recordset
+
+        lRs.OpenService("SELECT Chave, Dado FROM TouchTerminalConfig WHERE Terminal = " & ValorSQL(glTerminal, Recordset.TP.Numerico) & " ORDER BY Chave", "TouchTerminalConfig", "GERAL")
+        Return lRs.DataTable
+    End Function
+
+    ''' <summary>
+    ''' Keeps the rows (Chave, Dado) of byConfiguracao, rows without a Chave left out, as this
+    ''' terminal's rows of TouchTerminalConfig; False when the service failed.
+    ''' </summary>
+    Public Function GravaConfiguracaoRetaguarda(byConfiguracao As DataTable) As Boolean
+        If Not ExclusaoService("TouchTerminalConfig", "WHERE Terminal = " & ValorSQL(glTerminal, Recordset.TP.Numerico)) Then Return False
+
+        ' Select() leaves out the rows deleted in the grid.
+        For Each lLinha As DataRow In byConfiguracao.Select()
+            Dim lChave As String = Trim(glCommander.ValNull(lLinha("Chave"), ""))
+            If lChave <> "" Then
+                Dim lRs As New Recordset
+                lRs.Add("Terminal", glTerminal, Recordset.TP.Numerico)
+                lRs.Add("Chave", lChave, Recordset.TP.Texto)
+                lRs.Add("Dado", glCommander.ValNull(lLinha("Dado"), ""), Recordset.TP.Texto)
+                If Not ExecuteService("INSERT INTO TouchTerminalConfig " & lRs.Insert(), "GERAL", Guid.NewGuid) Then Return False
+            End If
+        Next
+        Return True
+    End Function
+
+    ''' <summary>The comanda item byControle handed over at the counter: status 30 (AguardandoEntrega) to 40 (Entregue).</summary>
+    Public Sub EntregaItemComanda(byControle As Double)
+        ExecuteService("UPDATE Comanda SET Status = 40, DataEntrega = GETDATE() WHERE Controle = " & ValorSQL(byControle, Recordset.TP.Numerico), "GERAL", Guid.NewGuid, False, True)
+    End Sub
+
+#End Region
+
 End Module

@@ -128,4 +128,22 @@ Module ModuloWPF
         glCliente = 0
     End Sub
 
+    ''' <summary>
+    ''' For the counter screens: byCarrega loads byTela when it opens and every 5 seconds while it
+    ''' is open; Escape closes it.
+    ''' </summary>
+    Public Sub AtualizaTelaBalcao(byTela As System.Windows.Window, byCarrega As Action)
+        Dim lTimer As New System.Windows.Threading.DispatcherTimer With {.Interval = New TimeSpan(0, 0, 5)}
+
+        AddHandler lTimer.Tick, Sub() byCarrega()
+        AddHandler byTela.Loaded, Sub()
+                                      byCarrega()
+                                      lTimer.Start()
+                                  End Sub
+        AddHandler byTela.Closed, Sub() lTimer.Stop()
+        AddHandler byTela.KeyDown, Sub(sender As Object, e As System.Windows.Input.KeyEventArgs)
+                                       If e.Key = System.Windows.Input.Key.Escape Then byTela.Close()
+                                   End Sub
+    End Sub
+
 End Module
