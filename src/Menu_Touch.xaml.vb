@@ -509,7 +509,7 @@ L0:
 
         FechaPopup()
 
-        Dim ObjReservaMesa As New TableReservationWindow
+        Dim ObjReservaMesa As New Reservar
 
         ObjReservaMesa.ShowDialog()
 

@@ -199,7 +199,7 @@ Module Module1
     End Function
 
     ''' <summary>byValor written into SQL by its TP, the way Recordset.Add writes it.</summary>
-    Private Function ValorSQL(byValor As Object, byTipo As Recordset.TP) As String
+    Public Function ValorSQL(byValor As Object, byTipo As Recordset.TP) As String
         Dim lValor As New Recordset
         lValor.Add("V", byValor, byTipo)
         Return Mid(lValor.Update(), Len("SET V = ") + 1)

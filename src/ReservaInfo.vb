@@ -134,10 +134,7 @@ Public Class ReservaInfo
 
         Dim lIntStatus As Integer = -1
         Dim loTbl As New Recordset
-        ' This filter matches the Where clause in CarregaOpcoes; keep them identical so the UPDATE
-        ' reaches exactly the listed rows.
-        Dim lStr As String = "Where ComandaReserva.Ambiente = " & pbAmbiente & " And ComandaReserva.Turno = " & pbTurno & " And ComandaReserva.CLiente = '" & Replace(pbCliente, "'", "''") & "' " &
-                             "And ComandaReserva.Agendamento Between '" & fDataIni & "' and '" & fDataFim & "' "
+        Dim lStr As String = WhereReserva()
 
         ' Takes the first item marked Selecionado = 1; -1 remains when none is marked.
         For Each loItem In Me.ListBoxStatus.Items
@@ -164,7 +161,7 @@ Public Class ReservaInfo
             ElseIf lIntStatus = 0 Then
 
                 If ExibeMensagem("ATENÇÃO! Confirma Cancelamento/Exclusão da Reserva?", DialogTypes.TipoMensagemMSGBOX.SimNao, DialogTypes.TipoMensagemIconeMSGBOX.Alerta) Then
-
+                    ExcluirReserva()
                 End If
 
             Else
@@ -179,6 +176,20 @@ Public Class ReservaInfo
         ' The window closes on every path, also when the status is unchanged.
         Me.Close()
 
+    End Sub
+
+    ''' <summary>
+    ''' The rows of this booking. This filter matches the Where clause in CarregaOpcoes; keep them
+    ''' identical so the UPDATE and the DELETE reach exactly the listed rows.
+    ''' </summary>
+    Private Function WhereReserva() As String
+        Return "Where ComandaReserva.Ambiente = " & pbAmbiente & " And ComandaReserva.Turno = " & pbTurno & " And ComandaReserva.CLiente = '" & Replace(pbCliente, "'", "''") & "' " &
+               "And ComandaReserva.Agendamento Between '" & fDataIni & "' and '" & fDataFim & "' "
+    End Function
+
+    ''' <summary>Deletes the booking: its rows free the tables again.</summary>
+    Private Sub ExcluirReserva()
+        Service.ExecuteService("DELETE FROM ComandaReserva " & WhereReserva(), "GERAL", Guid.NewGuid(), False, True)
     End Sub
 
     Public Sub CarregaOpcoes()
@@ -291,6 +302,8 @@ Err_Handle:
             ' -1 means no status item is marked.
             If lIntStatus < 0 Then
                 ExibeMensagem("Reserva NÃO pode ser excluída!", DialogTypes.TipoMensagemMSGBOX.OK, DialogTypes.TipoMensagemIconeMSGBOX.Alerta)
+            Else
+                ExcluirReserva()
             End If
 
             Me.Close()

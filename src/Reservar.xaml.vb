@@ -114,6 +114,26 @@ Err_Handler:
 
         fUtilizarTecladoVirtual = glTouchTerminalUtilizarTecladoVirtual
 
+        ' Opened from the menu with no booking day set: the day is today, and the area and then the
+        ' shift are picked first; without both there is nothing to book.
+        If pbData = "" Then
+            pbData = Today.ToShortDateString
+            glAmbiente = 0
+            glTurno = 0
+            Dim lAmbiente As New AmbienteWindow With {.Owner = Me}
+            lAmbiente.ShowDialog()
+            If glAmbiente <> 0 Then
+                Dim lTurno As New ShiftWindow With {.Owner = Me}
+                lTurno.ShowDialog()
+            End If
+            pbAmbiente = glAmbiente
+            pbTurno = glTurno
+            If pbAmbiente = 0 Or pbTurno = 0 Then
+                Me.Close()
+                Exit Sub
+            End If
+        End If
+
         BuscaCarregaHorasTurno()
 
         ' Shows the shift start on a 12-hour clock. For example, "18:30" shows as 06:30 PM and
@@ -172,6 +192,9 @@ Err_Handler:
 
         ' The booking is written only when this lookup has no row. Any row means a booking under
         ' this name already exists.
+        mTblReserva.OpenService("SELECT Ambiente, Turno, Agendamento, Cliente, QtdePessoas, Observacao, Status FROM ComandaReserva " &
+                                "WHERE Cliente = " & ValorSQL(txtCliente.Text, CentralCompumate.Net.Recordset.TP.Texto) & " AND Agendamento BETWEEN " &
+                                ValorSQL(lDataIniSQL, CentralCompumate.Net.Recordset.TP.Texto) & " AND " & ValorSQL(lDataFimSQL, CentralCompumate.Net.Recordset.TP.Texto), "ComandaReserva", "GERAL")
         If mTblReserva.EOF() Then
             If GravarReserva() Then
                 Me.Close()
@@ -179,6 +202,13 @@ Err_Handler:
 
         Else
             ExibeMensagem("Já existe reserva com este nome!", TipoMensagemMSGBOX.OK, TipoMensagemIconeMSGBOX.Informacao)
+            ' That booking is shown, where its status can be changed or it can be cancelled.
+            Dim lAgendamento As Date = mTblReserva.Fields("Agendamento")
+            Dim lInfo As New ReservaInfo With {.Owner = Me, .pbData = pbData, .pbAmbiente = mTblReserva.Fields("Ambiente"), .pbTurno = mTblReserva.Fields("Turno"),
+                                               .pbCliente = mTblReserva.Fields("Cliente"), .pbAgendamento = lAgendamento, .pbAgendamentoData = lAgendamento.ToString("dd/MM/yyyy"),
+                                               .pbAgendamentoHora = lAgendamento.ToString("HH:mm"), .pbQtdePessoas = mTblReserva.Fields("QtdePessoas"),
+                                               .pbObs = mTblReserva.Fields("Observacao"), .pbStatus = mTblReserva.Fields("Status")}
+            lInfo.ShowDialog()
         End If
     End Sub
 
@@ -267,6 +297,7 @@ Err_Handler:
                                 mTblVerificaMesa.Add("QtdeMesas", mTblReserva.DataTable.Rows(lIndice).Item("Qtde"), CentralCompumate.Net.Recordset.TP.tpInteger)
                                 mTblVerificaMesa.Add("Status", 1, CentralCompumate.Net.Recordset.TP.tpInteger)
                                 glCommander.AtribuirDataOperador(mTblVerificaMesa)
+                                ExecuteService("INSERT INTO ComandaReserva " & mTblVerificaMesa.Insert(), "GERAL", Guid.NewGuid)
                                 GravarReserva = True
                             Else
                                 ExibeMensagem("Verifique! Mesa indisponível!", TipoMensagemMSGBOX.OK, TipoMensagemIconeMSGBOX.Critical)
@@ -376,6 +407,7 @@ Err_Handler:
         glSQL3 = glSQL3 & "Order By status desc, Turno desc, Codigo "
 
         Try
+            lTblDados.OpenService(glSQL3, "ComandaMesa", "GERAL")
         Catch err As Exception
             glCommander.GravarLog("Erro executando ExSql Comando (" & glSQL3 & ") erro (" & err.Message & ")", True, "", "")
         End Try
@@ -400,7 +432,9 @@ Err_Handler:
         Dim lSQL As String
         Dim mTblDados As New CentralCompumate.Net.Recordset
 
+        glSQL2 = "Select HoraInicial, HoraFinal from ComandaTurno Where Codigo = " & ValorSQL(pbTurno, CentralCompumate.Net.Recordset.TP.Numerico)
         Try
+            mTblDados.OpenService(glSQL2, "ComandaTurno", "GERAL")
         Catch err As Exception
             glCommander.GravarLog("Erro executando ExSql Comando (" & glSQL2 & ") erro (" & err.Message & ")", True, "", "")
         End Try
@@ -441,6 +475,7 @@ Err_Handler:
         glSQL2 = glSQL2 & "Group By ComandaMesa.Formato, ComandaMesa.Capacidade "
 
         Try
+            mTblReserva.OpenService(glSQL2, "ComandaMesa", "GERAL")
         Catch err As Exception
             glCommander.GravarLog("Erro executando ExSql Comando (" & glSQL2 & ") erro (" & err.Message & ")", True, "", "")
         End Try
@@ -464,6 +499,7 @@ Err_Handler:
             glSQL3 = glSQL3 & "Group By ComandaMesa.Formato, ComandaMesa.Capacidade, ComandaReserva.Mesa, ComandaReserva.Ambiente, ComandaReserva.QtdeMesas "
 
             Try
+                mTblReservaAux.OpenService(glSQL3, "ComandaReserva", "GERAL")
             Catch err As Exception
                 glCommander.GravarLog("Erro executando ExSql Comando (" & glSQL3 & ") erro (" & err.Message & ")", True, "", "")
             End Try
@@ -708,7 +744,9 @@ Err_Handler:
         glSQL3 = glSQL3 & "and ComandaMesa.Capacidade = " & byCapacidade & " and ComandaMesa.Formato = " & byFormato & " and ComandaMesa.Ambiente = " & byAmbiente & " "
         glSQL3 = glSQL3 & ") T Where Status = 0 and Turno = "
 
+        ' First the tables with no booking at all, then those of this shift whose booking is free.
         Try
+            mTblMesaDisponivel.OpenService(glSQL3 & "0", "ComandaMesa", "GERAL")
         Catch err As Exception
             glCommander.GravarLog("Erro executando ExSql Comando (" & glSQL3 & ") erro (" & err.Message & ")", True, "", "")
         End Try
@@ -717,6 +755,7 @@ Err_Handler:
             Dim qtdeInicial As Integer = mTblMesaDisponivel.RecordCount
 
             Try
+                mTblMesaDisponivel.OpenService(glSQL3 & ValorSQL(pbTurno, CentralCompumate.Net.Recordset.TP.Numerico), "ComandaMesa", "GERAL")
             Catch err As Exception
                 glCommander.GravarLog("Erro executando ExSql Comando (" & glSQL3 & ") erro (" & err.Message & ")", True, "", "")
             End Try

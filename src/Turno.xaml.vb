@@ -82,6 +82,10 @@ Partial Public Class ShiftWindow
 
 
     Private Sub ItemButton_Click(sender As Object, e As RoutedEventArgs)
+        ' The touched row is the one chosen.
+        For Each item In ListBoxTurno.Items
+            item("Selecionado") = If(item Is sender.DataContext, 1, 0)
+        Next
         glTurno = RetornaOpcaoTurno()
         Me.Close()
     End Sub

@@ -65,6 +65,10 @@ Public Class AmbienteWindow
 
     Private Sub ItemButton_Click(sender As Object, e As RoutedEventArgs)
 
+        ' The touched row is the one chosen.
+        For Each obj In ListBoxAmbiente.Items
+            obj("Selecionado") = If(obj Is sender.DataContext, 1, 0)
+        Next
         glAmbiente = CInt(RetornaOpcaoAmbiente())
         Close()
 
