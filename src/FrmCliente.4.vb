@@ -45,6 +45,22 @@ Partial Class FrmCliente
         End If
     End Sub
 
+    ''' <summary>
+    ''' Gives txtDocumento the mask of the document type chosen in cmbTipoDocumento (1 CNPJ,
+    ''' 2 CPF) and empties it. It also runs when the type changes.
+    ''' </summary>
+    Private Sub VerificaDocumento()
+        Select Case Strings.Left(cmbTipoDocumento.Text, 1)
+            Case "1"
+                txtDocumento.Mascara = "__.___.___/____-__"
+            Case "2"
+                txtDocumento.Mascara = "___.___.___-__"
+            Case Else
+                txtDocumento.Mascara = ""
+        End Select
+        txtDocumento.SetaPadrao()
+    End Sub
+
     Private Sub SetaCamposObrigatorios()
         txtNome.Obrigatorio = True
         ' Address fields are required only once an address is typed; clearing it makes all of them
