@@ -376,4 +376,125 @@ Module Module1
 
 #End Region
 
+#Region "Permissões"
+
+    ''' <summary>
+    ''' True when the logged operator may cancel items (and, through this same right, open the
+    ''' settings and confirm or refuse website orders): character 30 of Operador.PERMITIR, or
+    ''' character 6 where PERMITIR is shorter, as FrmSenha checks "CANCELAR ITEM".
+    ''' </summary>
+    Public Function OperadorPodeExcluirItem() As Boolean
+        Dim lRs As New Recordset
+        Dim lPermitir As String
+
+        lRs.OpenService("SELECT PERMITIR FROM Operador WHERE Codigo = " & ValorSQL(glCommander.Operador, Recordset.TP.Numerico), "Operador", "GERAL")
+        If lRs.EOF Then Return False
+        lPermitir = glCommander.ValNull(lRs.Fields("PERMITIR"), "")
+        If Mid(lPermitir, 30, 1) = "" Then Return Mid(lPermitir, 6, 1) = "1"
+        Return Mid(lPermitir, 30, 1) <> "0"
+    End Function
+
+#End Region
+
+#Region "Cliente, tele-entrega e vem buscar"
+
+    ''' <summary>
+    ''' The next number for a delivery or pickup comanda: one above the highest number any comanda,
+    ''' open or closed, or any delivery or pickup order has used; 0 when it cannot be read.
+    ''' </summary>
+    Public Function BuscaProximaComandaTeleEntrega() As Double
+        Dim lRs As New Recordset
+
+        lRs.OpenService("SELECT MAX(Numero) AS Ultima FROM (" &
+                        "SELECT MAX(Comanda) AS Numero FROM Comanda " &
+                        "UNION ALL SELECT MAX(Comanda) FROM ComandaHistorico " &
+                        "UNION ALL SELECT MAX(ComandaTeleEntrega) FROM ComandaTeleEntrega " &
+                        "UNION ALL SELECT MAX(ComandaVemBuscar) FROM ComandaVemBuscar) Numeros", "Comanda", "GERAL")
+        If lRs.EOF Then Return 0
+        Return glCommander.ValNull(lRs.Fields("Ultima"), "**") + 1
+    End Function
+
+    ''' <summary>
+    ''' Checks the check digits of a CNPJ (byTipo 0) or a CPF (byTipo 1), given with or without its
+    ''' punctuation. A document with no digits (not given) passes; a wrong one is told and refused.
+    ''' </summary>
+    Public Function VerificaCGC_CPF(byTipo As Integer, byDocumento As String) As Boolean
+        Dim lDigitos As String = glCommander.SoNumeros(byDocumento, "")
+        Dim lTamanho As Integer = If(byTipo = 0, 14, 11)
+        Dim lValido As Boolean
+
+        If lDigitos = "" Then Return True
+
+        ' All digits equal (000.000.000-00 ...) pass the sums but are no document.
+        If lDigitos.Length = lTamanho AndAlso lDigitos.Distinct.Count > 1 Then
+            lValido = DigitoVerificador(Left(lDigitos, lTamanho - 2), byTipo) = Mid(lDigitos, lTamanho - 1, 1) AndAlso
+                      DigitoVerificador(Left(lDigitos, lTamanho - 1), byTipo) = Right(lDigitos, 1)
+        End If
+
+        If Not lValido Then
+            ExibeMensagem(If(byTipo = 0, "CNPJ", "CPF") & " inválido!", DialogTypes.TipoMensagemMSGBOX.OK, DialogTypes.TipoMensagemIconeMSGBOX.Critical)
+        End If
+        Return lValido
+    End Function
+
+    ''' <summary>
+    ''' The check digit that follows byNumero: the sum of each digit times its weight (2, 3, ...
+    ''' from the right; for a CNPJ the weights go back to 2 after 9), and 11 less the sum's
+    ''' remainder of 11, or 0 when that gives 10 or 11.
+    ''' </summary>
+    Private Function DigitoVerificador(byNumero As String, byTipo As Integer) As String
+        Dim lSoma As Integer
+        Dim lPeso As Integer = 2
+
+        For i As Integer = byNumero.Length To 1 Step -1
+            lSoma += Val(Mid(byNumero, i, 1)) * lPeso
+            lPeso += 1
+            If byTipo = 0 AndAlso lPeso > 9 Then lPeso = 2
+        Next
+
+        Dim lDigito As Integer = 11 - lSoma Mod 11
+        If lDigito >= 10 Then lDigito = 0
+        Return lDigito.ToString
+    End Function
+
+#End Region
+
+#Region "Telas de produção, balcão e configurações"
+
+    ''' <summary>This terminal's rows (Chave, Dado) of TouchTerminalConfig, as ConfiguracaoRetaguarda edits them.</summary>
+    Public Function CarregaTabelaConfiguracaoRetaguarda() As DataTable
+        Dim lRs As New Recordset
+
+        lRs.OpenService("SELECT Chave, Dado FROM TouchTerminalConfig WHERE Terminal = " & ValorSQL(glTerminal, Recordset.TP.Numerico) & " ORDER BY Chave", "TouchTerminalConfig", "GERAL")
+        Return lRs.DataTable
+    End Function
+
+    ''' <summary>
+    ''' Keeps the rows (Chave, Dado) of byConfiguracao, rows without a Chave left out, as this
+    ''' terminal's rows of TouchTerminalConfig; False when the service failed.
+    ''' </summary>
+    Public Function GravaConfiguracaoRetaguarda(byConfiguracao As DataTable) As Boolean
+        If Not ExclusaoService("TouchTerminalConfig", "WHERE Terminal = " & ValorSQL(glTerminal, Recordset.TP.Numerico)) Then Return False
+
+        ' Select() leaves out the rows deleted in the grid.
+        For Each lLinha As DataRow In byConfiguracao.Select()
+            Dim lChave As String = Trim(glCommander.ValNull(lLinha("Chave"), ""))
+            If lChave <> "" Then
+                Dim lRs As New Recordset
+                lRs.Add("Terminal", glTerminal, Recordset.TP.Numerico)
+                lRs.Add("Chave", lChave, Recordset.TP.Texto)
+                lRs.Add("Dado", glCommander.ValNull(lLinha("Dado"), ""), Recordset.TP.Texto)
+                If Not ExecuteService("INSERT INTO TouchTerminalConfig " & lRs.Insert(), "GERAL", Guid.NewGuid) Then Return False
+            End If
+        Next
+        Return True
+    End Function
+
+    ''' <summary>The comanda item byControle handed over at the counter: status 30 (AguardandoEntrega) to 40 (Entregue).</summary>
+    Public Sub EntregaItemComanda(byControle As Double)
+        ExecuteService("UPDATE Comanda SET Status = 40, DataEntrega = GETDATE() WHERE Controle = " & ValorSQL(byControle, Recordset.TP.Numerico), "GERAL", Guid.NewGuid, False, True)
+    End Sub
+
+#End Region
+
 End Module
