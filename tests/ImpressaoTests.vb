@@ -275,6 +275,23 @@ Public Class ImpressaoTests
         Assert.That(MontaImpressaoUtensiliosSTR(3), [Is].EqualTo(""))
     End Sub
 
+    <Test>
+    Public Sub ValorTotalDaComandaComAdicionaisEPorSetor()
+        Grava("TouchSetorProduto", False, "Produto", 10, "Terminal", 1, "Setor", 1)
+        Grava("TouchSetorProduto", False, "Produto", 11, "Terminal", 1, "Setor", 2)
+        Dim lItem As Long = GravaItem(300, 0, 10, 2, 10)
+        Grava("ComandaItemObservacao", True, "ControleComanda", lItem, "ObservacaoCodigo", 1, "ValorSomSub", 1.5, "Qtde", 2)
+        Grava("Comanda", True, "Comanda", 300, "Produto", 11, "Quantidade", 3, "QuantidadePaga", 1, "ValorUnitario", 4)
+        GravaItem(301, 0, 10, 1, 50)
+
+        ' 2 x (10 + 2 x 1,50) + (3 - 1 paid) x 4.
+        Assert.That(RetornaValorTotalComandaTeleEntrega(0, 300), [Is].EqualTo(34))
+        Assert.That(RetornaValorTotalComandaTeleEntrega(2, 300), [Is].EqualTo(8))
+        pbComanda = 300
+        Assert.That(RetornaValorTotalComanda(), [Is].EqualTo(34))
+        Assert.That(RetornaValorTotalComandaTeleEntrega(0, 302), [Is].EqualTo(0))
+    End Sub
+
     ''' <summary>
     ''' The ticket body's SQL (STUFF ... FOR XML, CONVERT) is T-SQL the stand-in cannot run, so the
     ''' tickets come out empty here: what is checked is the routing to each sector's printer and the
