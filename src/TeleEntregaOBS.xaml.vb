@@ -1,3 +1,4 @@
+Imports System.Windows
 Imports System.Windows.Controls
 Imports System.Windows.Input
 Imports System.IO.Ports
