@@ -24,6 +24,7 @@ Partial Module Module3
     Public pbPrintObs As String
     Public pbPrintDataHora As String
     Public pbPrintSetor As Integer
+    Private fStrDebug As String
 
     Public Sub CopiaImagensProdutoArquivo(Optional byObj As Object = Nothing)
         Dim lo As New CentralCompumate.Net.Recordset
@@ -92,7 +93,7 @@ Partial Module Module3
 
     End Sub
 
-    Public Function CentralizarTexto(Texto As String, TamLinha As Integer, Optional CFixo_se_vazio As Boolean = False) As String
+    Public Function CentralizarTexto(Texto As String, Optional TamLinha As Integer = 48, Optional CFixo_se_vazio As Boolean = False) As String
         ' Blank text gives "", or a full line of spaces when CFixo_se_vazio is set.
         If Len(Trim(Texto)) = 0 Then
             CentralizarTexto = ""
@@ -394,10 +395,10 @@ Partial Module Module3
     End Function
 
     Public Function Justifica(byParagrafo As String,
-            byNumeroColunas As Integer,
-            byEspacoPrimeiraLinha As Integer,
-            byQtdePalavrasNaoJustifica As Integer,
-            byQtdeEspacosComecoLinhas As Integer,
+            Optional byNumeroColunas As Integer = 48,
+            Optional byEspacoPrimeiraLinha As Integer = 0,
+            Optional byQtdePalavrasNaoJustifica As Integer = 0,
+            Optional byQtdeEspacosComecoLinhas As Integer = 0,
             Optional byValorUnitario As String = "") As String
         Dim fParagrafo As String = ""
         Dim UltimoParagrafo As String = ""
@@ -473,15 +474,13 @@ Partial Module Module3
 
                 ReDim Preserve espacos(UBound(espacos) + 1)
 
-                If byValorUnitario <> "" Then
-                    If y = 0 Then
-                        ' Only the first line gets the value, placed so it ends at column 48. With
-                        ' 38 columns and "12,50", 48-38-5 leaves 5 spaces.
-                        espacos(y) = StrDup(byQtdeEspacosComecoLinhas, " ") _
+                If byValorUnitario <> "" And y = 0 Then
+                    ' Only the first line gets the value, placed so it ends at column 48. With
+                    ' 38 columns and "12,50", 48-38-5 leaves 5 spaces.
+                    espacos(y) = StrDup(byQtdeEspacosComecoLinhas, " ") _
                     & fParagrafo _
                     & StrDup(48 - byNumeroColunas - Len(byValorUnitario), " ") _
                     & byValorUnitario & vbCrLf
-                    End If
                 Else
                     espacos(y) = StrDup(byQtdeEspacosComecoLinhas, " ") & fParagrafo & vbCrLf
                 End If
