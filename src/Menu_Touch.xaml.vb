@@ -46,7 +46,7 @@ Partial Public Class PrincipalWindow
             ObjPDVSabor.ShowDialog()
         Else
 
-            Dim ObjPDV As New ItensAdicionais
+            Dim ObjPDV As New ItensAdicionaisPedido
 
             ObjPDV.pbProduto = sender.datacontext("Produto")
             ObjPDV.pbComandaControle = sender.datacontext("Controle")

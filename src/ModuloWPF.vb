@@ -123,11 +123,6 @@ Module ModuloWPF
         Return lDialogo.fRetorno
     End Function
 
-    ''' <summary>Forgets the customer of the comanda shown.</summary>
-    Public Sub LimpaNomeCliente()
-        glCliente = 0
-    End Sub
-
     ''' <summary>The open MesaItens window, where FrmStatusEntrega shows its notice.</summary>
     Public pbFormMesaItens As MesaItens
 
