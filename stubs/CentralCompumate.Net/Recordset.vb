@@ -159,7 +159,8 @@ Public Class Recordset
             Case TP.Text, TP.Texto, TP.Char, TP._string, TP.tpText
                 Return Aspas(CStr(byValor))
             Case TP.Numerico, TP.Numero, TP.Decimal, TP.Integer, TP.Valor, TP._number, TP.tpInteger
-                If TypeOf byValor Is String AndAlso CStr(byValor).StartsWith("@") Then Return CStr(byValor)
+                ' A parameter (@Controle) or an expression (getdate()) goes as it is, unquoted.
+                If TypeOf byValor Is String AndAlso Trim(CStr(byValor)) <> "" AndAlso Not IsNumeric(byValor) Then Return CStr(byValor)
                 Return Numero(byValor)
             Case TP.DataEHora, TP.tpDataHora
                 Return Data(byValor)
