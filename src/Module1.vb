@@ -415,6 +415,31 @@ Module Module1
     End Function
 
     ''' <summary>
+    ''' Writes the row of the open delivery (pbComandaTeleEntrega) or pickup (pbComandaVemBuscar)
+    ''' order from what FrmCliente or TeleEntrega/VemBuscar set: the customer, the name, the delivery
+    ''' address and the date and time to deliver. An order that has its row already keeps it. The
+    ''' closing calls it before DeliveryOrderWindow, which reads and completes the row.
+    ''' </summary>
+    Public Sub GravaComandaTeleEntregaVemBuscar()
+        Dim lTabela As String = If(pbComandaTeleEntrega > 0, "ComandaTeleEntrega", "ComandaVemBuscar")
+        Dim lComanda As Double = If(pbComandaTeleEntrega > 0, pbComandaTeleEntrega, pbComandaVemBuscar)
+        Dim lRs As New Recordset
+
+        If lComanda <= 0 Then Exit Sub
+        lRs.OpenService("SELECT Controle FROM " & lTabela & " WHERE " & lTabela & " = " & ValorSQL(lComanda, Recordset.TP.Numerico), lTabela, "GERAL")
+        If Not lRs.EOF Then Exit Sub
+
+        lRs.Add("Controle", "@Controle", Recordset.TP.Numerico)
+        lRs.Add(lTabela, lComanda, Recordset.TP.Numerico)
+        lRs.Add("Cliente", pbClienteComandaTeleEntregaVemBuscar, Recordset.TP.Numerico)
+        lRs.Add("Nome", pbNomeVemBuscarTeleEntrega, Recordset.TP.Texto)
+        If pbComandaTeleEntrega > 0 Then lRs.Add("Endereco", pbCodigoEnderecoClienteComandaTeleEntregaVemBuscar, Recordset.TP.Numerico)
+        lRs.Add("DataEntregar", CDate(glDataEntregar & " " & glHoraEntregar), Recordset.TP.DataEHora)
+        glCommander.AtribuirDataOperador(lRs)
+        ExecuteServiceID("INSERT INTO " & lTabela & " " & lRs.Insert(), "GERAL", Guid.NewGuid, False, True)
+    End Sub
+
+    ''' <summary>
     ''' Checks the check digits of a CNPJ (byTipo 0) or a CPF (byTipo 1), given with or without its
     ''' punctuation. A document with no digits (not given) passes; a wrong one is told and refused.
     ''' </summary>

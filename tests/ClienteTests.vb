@@ -6,10 +6,15 @@ Imports System.Windows.Forms
 ''' the number a new delivery or pickup comanda gets.
 ''' </summary>
 <TestFixture>
-Public Class ClienteTests
+Partial Public Class ClienteTests
 
     <SetUp>
     Public Sub Preparar()
+        ' The stand-in service runs in this process: with the Windows Forms synchronization
+        ' context on the test's thread, its answers would wait for that thread (not so with the
+        ' real, separate server).
+        WindowsFormsSynchronizationContext.AutoInstall = False
+        Threading.SynchronizationContext.SetSynchronizationContext(Nothing)
         ServicoLocal.Limpar("Comanda", "ComandaHistorico", "ComandaTeleEntrega", "ComandaVemBuscar")
     End Sub
 
@@ -39,10 +44,17 @@ Public Class ClienteTests
         Return lTextos
     End Function
 
-    Private Shared Sub GravaNumero(byTabela As String, byColuna As String, byNumero As Integer)
+    ''' <summary>Writes a row of byTabela from pairs of column and value.</summary>
+    Private Shared Sub Grava(byTabela As String, ParamArray byColunasValores As Object())
         Dim lRs As New Recordset
-        lRs.Add(byColuna, byNumero, Recordset.TP.Numerico)
+        For i As Integer = 0 To byColunasValores.Length - 1 Step 2
+            lRs.Add(byColunasValores(i), byColunasValores(i + 1))
+        Next
         Assert.That(ExecuteService("INSERT INTO " & byTabela & " " & lRs.Insert(), "GERAL", Guid.NewGuid, False, False), [Is].True)
+    End Sub
+
+    Private Shared Sub GravaNumero(byTabela As String, byColuna As String, byNumero As Integer)
+        Grava(byTabela, byColuna, byNumero)
     End Sub
 
     <Test>
