@@ -128,9 +128,11 @@ Namespace TextBoxEx
             MyBase.OnGotFocus(e)
         End Sub
 
+        ''' <summary>Leaving a box with an Sql and a Base looks its value up, before the form's LostFocus handler reads Existe.</summary>
         Protected Overrides Sub OnLostFocus(e As EventArgs)
             fFocado = False
             AtualizaCor()
+            If Not String.IsNullOrEmpty(Sql) AndAlso Not String.IsNullOrEmpty(Base) AndAlso Consulta IsNot Nothing Then ProcuraCadastro()
             MyBase.OnLostFocus(e)
         End Sub
 
