@@ -27,7 +27,12 @@ Module ModuloVenda
     Public Sub FecharComanda()
         If pbComanda = 0 Then Exit Sub
 
+        ' DeliveryOrderWindow clears these on OK; the tickets still need them.
+        Dim lComandaTeleEntrega As Double = pbComandaTeleEntrega
+        Dim lComandaVemBuscar As Double = pbComandaVemBuscar
+
         If pbComandaTeleEntrega > 0 Or pbComandaVemBuscar > 0 Then
+            GravaComandaTeleEntregaVemBuscar()
             glTeleEntregaVoltarSemFinalizar = False
             Dim lTeleEntrega As New DeliveryOrderWindow With {.Owner = pbFormPrincipal}
             lTeleEntrega.ShowDialog()
@@ -52,7 +57,7 @@ Module ModuloVenda
             End If
         End If
 
-        Imprimir_Comanda_Setor_TCPIP(pbComanda, pbComandaTeleEntrega, "0", pbComandaVemBuscar)
+        Imprimir_Comanda_Setor_TCPIP(pbComanda, lComandaTeleEntrega, "0", lComandaVemBuscar)
         EncerraComanda(pbComanda, pbMesa)
 
         pbComanda = 0

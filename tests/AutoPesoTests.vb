@@ -43,9 +43,6 @@ Public Class AutoPesoTests
     <Test>
     Public Sub TimerGravaCadaPesoEstavelNovo()
         Using lBalanca As New BalancaSimulada()
-            ' The service stand-in answers in this process: with the forms' context on this thread
-            ' its calls would wait for this thread to be free.
-            System.Windows.Forms.WindowsFormsSynchronizationContext.AutoInstall = False
             Dim lTela As New FrmAutoPeso
             ' Load's schedule query (CONVERT, DATEPART) is SQL Server's; the stand-in service cannot
             ' run it, so the products it finds are given here.

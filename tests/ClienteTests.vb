@@ -10,11 +10,6 @@ Partial Public Class ClienteTests
 
     <SetUp>
     Public Sub Preparar()
-        ' The stand-in service runs in this process: with the Windows Forms synchronization
-        ' context on the test's thread, its answers would wait for that thread (not so with the
-        ' real, separate server).
-        WindowsFormsSynchronizationContext.AutoInstall = False
-        Threading.SynchronizationContext.SetSynchronizationContext(Nothing)
         ServicoLocal.Limpar("Comanda", "ComandaHistorico", "ComandaTeleEntrega", "ComandaVemBuscar")
     End Sub
 
@@ -27,7 +22,7 @@ Partial Public Class ClienteTests
         Dim lTimer As New Timer With {.Interval = 50}
         AddHandler lTimer.Tick,
             Sub()
-                For Each lCaixa As Form In Application.OpenForms.Cast(Of Form).ToList
+                For Each lCaixa As Form In System.Windows.Forms.Application.OpenForms.Cast(Of Form).ToList
                     If lCaixa.GetType.Name <> "MessageBoxForm" OrElse Not lCaixa.Visible Then Continue For
                     Dim lTipo As Type = lCaixa.GetType
                     lTextos.Add(CStr(lTipo.GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(lCaixa)))

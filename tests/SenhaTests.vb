@@ -48,7 +48,7 @@ Public Class SenhaTests
         Dim lTexto As String = Nothing
         Dim lTimer As New Timer With {.Interval = 200}
         AddHandler lTimer.Tick, Sub()
-                                    For Each lForm As Form In Application.OpenForms
+                                    For Each lForm As Form In System.Windows.Forms.Application.OpenForms
                                         If lForm IsNot fSenha Then
                                             lTexto = TextoDaMensagem(lForm)
                                             lTimer.Stop()

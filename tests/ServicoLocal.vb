@@ -19,6 +19,9 @@ Public Class ServicoLocal
         lLivre.Start()
         Dim lPorta As Integer = CType(lLivre.LocalEndpoint, IPEndPoint).Port
         lLivre.Stop()
+        ' The service answers in this process: a form's synchronization context on the test thread
+        ' would make the client wait for a message loop that never runs.
+        System.Windows.Forms.WindowsFormsSynchronizationContext.AutoInstall = False
         RegistraContratoNoMono()
         fPasta = Path.Combine(Path.GetTempPath(), "ttv-testes-" & Guid.NewGuid.ToString("N"))
         Directory.CreateDirectory(fPasta)

@@ -13,9 +13,6 @@ Public Class StatusEntregaTests
 
     <SetUp>
     Public Sub Preparar()
-        ' A form would otherwise put its synchronization context on the test thread, where the
-        ' service client's replies would wait for a message loop that never runs.
-        Windows.Forms.WindowsFormsSynchronizationContext.AutoInstall = False
         ServicoLocal.Limpar("Comanda", "ComandaItemObservacao", "ComandaTeleEntrega", "Produto", "TouchObservacao")
         ImpressaoPadrao()
 
