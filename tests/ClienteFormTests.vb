@@ -37,7 +37,7 @@ Partial Public Class ClienteTests
         frmClienteClasse = New FrmCliente With {.pbVemBuscar = byVemBuscar}
         frmClienteClasse.txtCodigo.Text = byCodigo
         frmClienteClasse.Show()
-        Application.DoEvents()
+        System.Windows.Forms.Application.DoEvents()
         CType(frmClienteClasse.GroupBox1.Controls("txtDataEntrega"), DateTimePicker).Value = Today.AddDays(1)
         frmClienteClasse.txtHoraEntrega.Text = "12:00"
         Return frmClienteClasse
@@ -177,7 +177,7 @@ Partial Public Class ClienteTests
         ' Added as FrmCliente's Incluir opens it: from the customer's CEP and phone.
         Dim lEndereco As New FrmEndereco With {.pbForcliCodigo = 9, .pbTipo = "N", .pbCep = "95020-000", .pbFone = "5432221111", .pbTipoDocumento = 2}
         lEndereco.Show()
-        Application.DoEvents()
+        System.Windows.Forms.Application.DoEvents()
         Assert.That(lEndereco.txtCEP.Text, [Is].EqualTo("95020-000"))
         lEndereco.txtNome.Text = "Trabalho"
         lEndereco.txtEndereco.Text = "Rua Pinheiro Machado"
@@ -193,7 +193,7 @@ Partial Public Class ClienteTests
         ' Changed as Alterar opens it: the row is read and written back.
         lEndereco = New FrmEndereco With {.pbForcliCodigo = 9, .pbTipo = "A", .pbCodigoEndereco = lCodigo}
         lEndereco.Show()
-        Application.DoEvents()
+        System.Windows.Forms.Application.DoEvents()
         Assert.That(lEndereco.txtEndereco.Text, [Is].EqualTo("RUA PINHEIRO MACHADO"))
         lEndereco.txtNumeroEndereco.Text = "510"
         lEndereco.cmdOK.PerformClick()
@@ -237,7 +237,7 @@ Partial Public Class ClienteTests
         lHistorico.Rows.Add(901, "10/12/26 20:00", 20, "SALADA", 0.5, 20, 40, "P")
         lHistorico.Rows.Add(902, "10/12/26 20:00", 30, "REFRIGERANTE", 1, 8, 8, "")
         lForm.grd.DataSource = lHistorico.DefaultView
-        Application.DoEvents()
+        System.Windows.Forms.Application.DoEvents()
         lForm.grd.Rows(0).Cells("Selecao").Value = True
         lForm.grd.Rows(1).Cells("Selecao").Value = True
 
@@ -271,7 +271,7 @@ Partial Public Class ClienteTests
         ' What F1 opens: the shortcut list of the customer form.
         frmTeclasAtalhoClasse = New FrmTeclasAtalho With {.pbNomeTela = lForm.Name}
         frmTeclasAtalhoClasse.Show()
-        Application.DoEvents()
+        System.Windows.Forms.Application.DoEvents()
         GetType(Form).GetMethod("OnActivated", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frmTeclasAtalhoClasse, {EventArgs.Empty})
         Assert.That(frmTeclasAtalhoClasse.tvMenu.Nodes.Cast(Of TreeNode).Select(Function(n) n.Name), [Is].EqualTo({"F1", "F2", "F3", "F5", "ESC"}))
 
