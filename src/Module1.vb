@@ -522,4 +522,11 @@ Module Module1
 
 #End Region
 
+#Region "Pesquisa"
+
+    ' The list search open (Pesquisa.MontaListaSQL shows it; FrmPesquisaComando runs its search).
+    Public frmPesquisaClasse As FrmPesquisa
+
+#End Region
+
 End Module

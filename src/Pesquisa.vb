@@ -48,6 +48,7 @@ Public Class Pesquisa
         MontaListaSQL = False
 
         frmPesquisaClasse = New FrmPesquisa
+        frmPesquisaClasse.pbPesquisa = Me
         frmPesquisaClasse.Text1.Text = ""
         glPesquisarPor = ""
 

@@ -1,0 +1,118 @@
+Imports System.Windows.Forms
+
+''' <summary>
+''' The list search (Pesquisa.MontaListaSQL, FrmPesquisa): a list of ListaPesquisa shown, searched
+''' and a row chosen as the operator would, through a timer acting on the open form.
+''' </summary>
+<TestFixture>
+Public Class PesquisaTests
+
+    <SetUp>
+    Public Sub Preparar()
+        ' A form would otherwise put its synchronization context on the test thread, where the
+        ' service client's replies would wait for a message loop that never runs.
+        WindowsFormsSynchronizationContext.AutoInstall = False
+        ServicoLocal.Limpar("ListaPesquisa", "ListaPesquisaItem", "Cidade", "EntradaPadrao")
+        glListaPesquisaLikeAtivo = False
+
+        Grava("ListaPesquisa", "Codigo", 1, "NomeLista", "cidade", "Titulo", "Cidades", "[From]", "Cidade", "[Where]", "Cidade.UF = 'RS'", "[Order]", "Nome", "PesquisarPor", "Nome")
+        Grava("ListaPesquisaItem", "CodigoLista", 1, "Ordem", 1, "Numero", 1, "Decimais", "0", "Descricao", "Código", "Tamanho", 90, "Campo", "Codigo")
+        Grava("ListaPesquisaItem", "CodigoLista", 1, "Ordem", 2, "Numero", 0, "Descricao", "Nome", "Tamanho", 300, "Campo", "Nome")
+        Grava("Cidade", "Codigo", 1, "Nome", "Porto Alegre", "UF", "RS")
+        Grava("Cidade", "Codigo", 2, "Nome", "Canoas", "UF", "RS")
+        Grava("Cidade", "Codigo", 3, "Nome", "Porto Velho", "UF", "RO")
+        Grava("Cidade", "Codigo", 4, "Nome", "Portão", "UF", "RS")
+    End Sub
+
+    Private Shared Sub Grava(byTabela As String, ParamArray byCampos As Object())
+        Dim lRs As New Recordset
+        For i As Integer = 0 To byCampos.Length - 1 Step 2
+            lRs.Add(byCampos(i), byCampos(i + 1), If(TypeOf byCampos(i + 1) Is String, Recordset.TP.Texto, Recordset.TP.Numerico))
+        Next
+        Assert.That(ExecuteService("INSERT INTO " & byTabela & " " & lRs.Insert(), "GERAL", Guid.NewGuid, False, False), [Is].True)
+    End Sub
+
+    ''' <summary>Runs byAcao on the first open form of type T once the modal loop runs.</summary>
+    Private Shared Function AgeNoFormulario(Of T As Form)(byAcao As Action(Of T)) As Timer
+        Dim lTimer As New Timer With {.Interval = 200}
+        AddHandler lTimer.Tick, Sub()
+                                    For Each lForm As Form In Application.OpenForms
+                                        If TypeOf lForm Is T Then
+                                            lTimer.Stop()
+                                            Try
+                                                byAcao(lForm)
+                                            Catch ex As Exception
+                                                ' The form closes, so that the test fails instead of waiting.
+                                                lForm.Close()
+                                                Assert.Fail(ex.ToString)
+                                            End Try
+                                            Exit For
+                                        End If
+                                    Next
+                                End Sub
+        lTimer.Start()
+        Return lTimer
+    End Function
+
+    Private Shared Function Nomes(byForm As FrmPesquisa) As String
+        Return String.Join(",", byForm.grdLista.Rows.Cast(Of DataGridViewRow).Select(Function(r) CStr(r.Cells(1).Value)))
+    End Function
+
+    <Test>
+    Public Sub ProcuraNaListaEEscolheUmaLinha()
+        Dim lVistos As New List(Of String)
+        Dim lPesquisa As New Pesquisa
+
+        Using lTimer As Timer = AgeNoFormulario(Of FrmPesquisa)(
+            Sub(f)
+                lVistos.Add(f.Text & "|" & f.grdLista.Columns(0).HeaderText & "|" & f.grdLista.Columns(1).HeaderText & "|" & Nomes(f))
+                ' Without LIKE the name must be the whole name.
+                f.Text1.Text = "Porto"
+                lVistos.Add(f.ExecutaComando() & "|" & Nomes(f))
+                f.Text1.Text = "Canoas"
+                lVistos.Add(f.ExecutaComando() & "|" & Nomes(f))
+                ' The touch entry: the command bar's text is searched, and it closes on rows found.
+                f.pbPesquisa.glLike = True
+                f.cmdProcurar.PerformClick()
+                Dim lComando As FrmPesquisaComando = Application.OpenForms.OfType(Of FrmPesquisaComando).First
+                lComando.txtProcura.Text = "Port"
+                lComando.cmdExecutar.PerformClick()
+                lVistos.Add(lComando.IsDisposed & "|" & f.Text1.Text & "|" & Nomes(f))
+                f.grdLista.CurrentCell = f.grdLista.Rows(1).Cells(0)
+                f.cmdOK.PerformClick()
+            End Sub)
+            Assert.That(lPesquisa.MontaListaSQL("cidade"), [Is].True)
+        End Using
+
+        Assert.That(lVistos, [Is].EqualTo({"Cidades|Código|Nome|Canoas,Porto Alegre,Portão",
+                                            "False|",
+                                            "True|Canoas",
+                                            "True|Port|Porto Alegre,Portão"}))
+        Assert.That(lPesquisa.glCodigo, [Is].EqualTo("4"))
+    End Sub
+
+    <Test>
+    Public Sub ListaFechadaOuInexistenteNaoDaCodigo()
+        Dim lPesquisa As New Pesquisa
+        Using lTimer As Timer = AgeNoFormulario(Of FrmPesquisa)(Sub(f) f.cmdFechar.PerformClick())
+            Assert.That(lPesquisa.MontaListaSQL("cidade"), [Is].False)
+        End Using
+        Assert.That(lPesquisa.glCodigo, [Is].Null.Or.Empty)
+
+        ' The list's name is missing from ListaPesquisa: a message box says so.
+        Dim lMensagem As Boolean
+        Dim lTimerMensagem As New Timer With {.Interval = 200}
+        AddHandler lTimerMensagem.Tick, Sub()
+                                            For Each lForm As Form In Application.OpenForms
+                                                lTimerMensagem.Stop()
+                                                lMensagem = True
+                                                lForm.Close()
+                                                Exit For
+                                            Next
+                                        End Sub
+        lTimerMensagem.Start()
+        Assert.That(New Pesquisa().MontaListaSQL("produto"), [Is].False)
+        lTimerMensagem.Dispose()
+        Assert.That(lMensagem, [Is].True)
+    End Sub
+End Class
