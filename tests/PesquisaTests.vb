@@ -36,7 +36,7 @@ Public Class PesquisaTests
     Private Shared Function AgeNoFormulario(Of T As Form)(byAcao As Action(Of T)) As Timer
         Dim lTimer As New Timer With {.Interval = 200}
         AddHandler lTimer.Tick, Sub()
-                                    For Each lForm As Form In Application.OpenForms
+                                    For Each lForm As Form In System.Windows.Forms.Application.OpenForms
                                         If TypeOf lForm Is T Then
                                             lTimer.Stop()
                                             Try
@@ -74,7 +74,7 @@ Public Class PesquisaTests
                 ' The touch entry: the command bar's text is searched, and it closes on rows found.
                 f.pbPesquisa.glLike = True
                 f.cmdProcurar.PerformClick()
-                Dim lComando As FrmPesquisaComando = Application.OpenForms.OfType(Of FrmPesquisaComando).First
+                Dim lComando As FrmPesquisaComando = System.Windows.Forms.Application.OpenForms.OfType(Of FrmPesquisaComando).First
                 lComando.txtProcura.Text = "Port"
                 lComando.cmdExecutar.PerformClick()
                 lVistos.Add(lComando.IsDisposed & "|" & f.Text1.Text & "|" & Nomes(f))
@@ -103,7 +103,7 @@ Public Class PesquisaTests
         Dim lMensagem As Boolean
         Dim lTimerMensagem As New Timer With {.Interval = 200}
         AddHandler lTimerMensagem.Tick, Sub()
-                                            For Each lForm As Form In Application.OpenForms
+                                            For Each lForm As Form In System.Windows.Forms.Application.OpenForms
                                                 lTimerMensagem.Stop()
                                                 lMensagem = True
                                                 lForm.Close()
