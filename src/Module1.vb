@@ -332,14 +332,7 @@ Module Module1
     ''' today's prices of TabelaListaPreco.
     ''' </summary>
     Public Sub Atualiza_Precos()
-        Dim lOperador As String = ValorSQL(glUsuario, Recordset.TP.Numerico)
-        Dim lLista As String = ValorSQL(glListaPreco, Recordset.TP.Numerico)
-
-        If ExecuteService("DELETE FROM ComandaListaPreco WHERE Operador = " & lOperador & " AND Lista = " & lLista, "GERAL", Guid.NewGuid) Then
-            ExecuteService("INSERT INTO ComandaListaPreco (Operador, Lista, Produto, Un, Preco) " &
-                           "SELECT " & lOperador & ", " & lLista & ", Produto, Un, Preco " &
-                           "FROM TabelaListaPreco (" & lLista & ", " & ValorSQL(Now.ToString("yyyy-MM-dd"), Recordset.TP.Texto) & ", 0, 0)", "GERAL", Guid.NewGuid)
-        End If
+        ExecuteService(Monta_SP_Atualiza_Precos_E_Verifica_AtualizacaoPendente(), "GERAL", Guid.NewGuid)
     End Sub
 
     ''' <summary>Loads the shared default entries (EntradaPadrao) the screens use.</summary>
@@ -397,6 +390,10 @@ Module Module1
 #End Region
 
 #Region "Cliente, tele-entrega e vem buscar"
+
+    ' The customer form open for a delivery or pickup order, and its shortcut list (F1).
+    Public frmClienteClasse As FrmCliente
+    Public frmTeclasAtalhoClasse As FrmTeclasAtalho
 
     ''' <summary>
     ''' The next number for a delivery or pickup comanda: one above the highest number any comanda,
@@ -523,6 +520,20 @@ Module Module1
 #End Region
 
 #Region "Pesquisa"
+
+    ''' <summary>
+    ''' The list search of a field (FrmCliente's F4 and list buttons): the search list byCampo's
+    ''' ListaPesquisa names (Pesquisa, over ListaPesquisa), filtered by byWhere; the code chosen goes
+    ''' into byCampo, which then looks it up.
+    ''' </summary>
+    Public Sub ProcuraCadastroGeral(byCampo As TextBoxEx.TextBoxEx, byWhere As String)
+        Dim lPesquisa As New Pesquisa
+
+        If lPesquisa.MontaListaSQL(byCampo.ListaPesquisa, byWhere) Then
+            byCampo.Text = lPesquisa.glCodigo
+            byCampo.ProcuraCadastro()
+        End If
+    End Sub
 
     ' The list search open (Pesquisa.MontaListaSQL shows it; FrmPesquisaComando runs its search).
     Public frmPesquisaClasse As FrmPesquisa

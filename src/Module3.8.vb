@@ -284,11 +284,8 @@ Partial Module Module3
 
     ''' <summary>The header of a management print-out: the lines to advance and the title, large.</summary>
     Private Function MontaTituloRelatorioGerencial(ByVal byTitulo As String) As String
-        Dim STR As String = ""
+        Dim STR As String = CrLf(glAvancarCabecalhoLinhas)
 
-        For i As Integer = 1 To glAvancarCabecalhoLinhas
-            STR &= vbCrLf
-        Next
         STR &= StrDup(48, "-") & vbCrLf
         STR &= MudaFonte_ESC_POS(CentralizarTexto(byTitulo, 24), True, True, True) & vbCrLf
         STR &= StrDup(48, "-") & vbCrLf

@@ -180,7 +180,7 @@ Partial Public Class UtensiliosWindow
         ' The inner join leaves out any utensil whose sector has no matching row.
         glSQL2 += "Inner Join TouchSetorProducao on TouchSetorProducao.Codigo = TouchUtensilios.Setor "
 
-        mTblUtensilios.OpenService(glSQL2, "TouchUtensilios", "GERAL")
+        mTblUtensilios.OpenService(glSQL2, "TouchUtensilios")
 
         Dim i As Integer
         ' RowNumber becomes 0..n-1 in load order. It is used as the index into both the DataTable
@@ -205,7 +205,7 @@ Partial Public Class UtensiliosWindow
         glSQL1 += "inner join Forcli on Forcli.Codigo = ComandaCadastro.Cliente "
         glSQL1 += "where ComandaCadastro.codigo = " + pbComanda.ToString
 
-        byRst.OpenService(glSQL1, "ComandaCadastro", "GERAL")
+        byRst.OpenService(glSQL1, "ComandaCadastro")
 
         Dim byComandaCliente As String = "Comanda: " + pbComanda.ToString
 

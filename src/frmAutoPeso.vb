@@ -33,7 +33,7 @@ Public Class FrmAutoPeso
         vSQL += "where GETDATE() between convert(datetime, (REPLACE(CONVERT(VARCHAR, getdate(),111),'/','-') + ' ' + HoraInicial)) and convert(datetime, (REPLACE(CONVERT(VARCHAR, getdate(),111),'/','-') + ' ' + HoraFinal)) "
         vSQL += "and DATEPART(dw, GETDATE()) = CodigoDiaSemana "
         Dim vWhere As String = "And Refeicao = 0 and TipoRefeicao = 0"
-        OpenService(vRS, vSQL & vWhere, "TouchAutoPeso", "GERAL")
+        OpenService(vRS, vSQL & vWhere, "TouchAutoPeso")
         If Not vRS.EOF Then
             fProdutoPeso = vRS("Produto")
             fProdutoPesoNome = vRS("Nome")
@@ -45,7 +45,7 @@ Public Class FrmAutoPeso
         ' This uses the same schedule filter with TipoRefeicao = 1 to find the flat-price product.
         ' With no row it stays 0.
         vWhere = "And Refeicao = 0 and TipoRefeicao = 1"
-        OpenService(vRS, vSQL & vWhere, "TouchAutoPeso", "GERAL")
+        OpenService(vRS, vSQL & vWhere, "TouchAutoPeso")
         If Not vRS.EOF Then
             fProdutoLivre = vRS("Produto")
             fProdutoLivreNome = vRS("Nome")
@@ -105,7 +105,7 @@ Public Class FrmAutoPeso
         For i = 0 To UBound(fProdutosComanda)
             If Trim(fProdutosComanda(i)) <> "" Then
                 If IsNumeric(fProdutosComanda(i)) Then
-                    OpenService(vRSComanda, $"SELECT Nome FROM Produto WHERE Codigo = {fProdutosComanda(i)}", "Produto", "GERAL")
+                    OpenService(vRSComanda, $"SELECT Nome FROM Produto WHERE Codigo = {fProdutosComanda(i)}", "Produto")
                     If Not vRSComanda.EOF Then
                         If fImprimirComandaCodigo > 0 Then
                             fProdutosComandaNome(i) = Format(CType(fProdutosComanda(i), Int32), StrDup(CType(vMaiorCodigo, Int32), "0")) & " " & Trim(vRSComanda("Nome"))
@@ -169,14 +169,14 @@ Public Class FrmAutoPeso
         ' No ticket number was given or found, so nothing is recorded.
         If pbComanda = Nothing Then Exit Sub
 
-        OpenService(vRSTemp, "SELECT EXPrecoVenda FROM Produto WHERE Codigo = " & fProdutoLivre, "Produto", "GERAL")
+        OpenService(vRSTemp, "SELECT EXPrecoVenda FROM Produto WHERE Codigo = " & fProdutoLivre, "Produto")
         If Not vRSTemp.EOF Then
             vValorTotalLivre = vRSTemp("EXPrecoVenda")
         End If
 
         ' This must stay the last query on vRSTemp. The per-kilo unit price and the printed price
         ' per kilo are read from its current row further down.
-        OpenService(vRSTemp, "SELECT EXPrecoVenda FROM Produto WHERE Codigo = " & fProdutoPeso, "Produto", "GERAL")
+        OpenService(vRSTemp, "SELECT EXPrecoVenda FROM Produto WHERE Codigo = " & fProdutoPeso, "Produto")
         If Not vRSTemp.EOF Then
             vValorTotalPeso = vRSTemp("EXPrecoVenda") * byPesoBalanca
         End If
