@@ -18,11 +18,11 @@ Partial Public Class ClienteTests
     ''' <summary>The company, its city and country, the state's region and an operator allowed to register customers.</summary>
     Private Shared Sub PreparaCadastro()
         ServicoLocal.Limpar("Forcli", "ForcliTipo", "Endereco", "Contato", "ContatoTipo", "Operador", "Empresa", "EntradaPadrao", "UFREGIAO", "Cidade", "LivPaises")
-        Grava("Empresa", "Codigo", 1, "CEP", "95020-000", "CodigoCidade", 4305108, "UF", "RS", "CodPais", 1058)
-        Grava("Cidade", "Codigo", 4305108, "Nome", "CAXIAS DO SUL", "UF", "RS")
-        Grava("LivPaises", "Codigo", 1058, "Nome", "BRASIL")
-        Grava("UFREGIAO", "Estado", "RS", "Regiao", 5)
-        Grava("Operador", "Codigo", 1, "Nome", "CAIXA", "PERMITIR", New String("1"c, 40))
+        Grava("Empresa", False, "Codigo", 1, "CEP", "95020-000", "CodigoCidade", 4305108, "UF", "RS", "CodPais", 1058)
+        Grava("Cidade", False, "Codigo", 4305108, "Nome", "CAXIAS DO SUL", "UF", "RS")
+        Grava("LivPaises", False, "Codigo", 1058, "Nome", "BRASIL")
+        Grava("UFREGIAO", False, "Estado", "RS", "Regiao", 5)
+        Grava("Operador", False, "Codigo", 1, "Nome", "CAIXA", "PERMITIR", New String("1"c, 40))
         glCommander.Operador = 1
         Inicia()
         pbComanda = 0
@@ -46,8 +46,8 @@ Partial Public Class ClienteTests
     <Test>
     Public Sub NovoClienteGravadoAbreTeleEntrega()
         PreparaCadastro()
-        Grava("Forcli", "Codigo", 1, "Nome", "ANA")
-        Grava("Forcli", "Codigo", 2, "Nome", "BETO")
+        Grava("Forcli", False, "Codigo", 1, "Nome", "ANA")
+        Grava("Forcli", False, "Codigo", 2, "Nome", "BETO")
         Dim lForm As FrmCliente = AbreCliente()
 
         lForm.ProcessaEvento(Keys.F2)
@@ -109,7 +109,7 @@ Partial Public Class ClienteTests
     <Test>
     Public Sub ClienteAlteradoAbreVemBuscar()
         PreparaCadastro()
-        Grava("Forcli", "Codigo", 5, "Nome", "JOAO", "TipoDocumento", 1, "Documento", "11.222.333/0001-81", "UF", "RS", "Fone", "5432221111")
+        Grava("Forcli", False, "Codigo", 5, "Nome", "JOAO", "TipoDocumento", 1, "Documento", "11.222.333/0001-81", "UF", "RS", "Fone", "5432221111")
         Dim lForm As FrmCliente = AbreCliente("5", byVemBuscar:=True)
 
         ' Read back on opening.
@@ -149,7 +149,7 @@ Partial Public Class ClienteTests
     <Test>
     Public Sub CpfDigitadoAchaOClienteECnpjNovoAbreCadastro()
         PreparaCadastro()
-        Grava("Forcli", "Codigo", 7, "Nome", "CARLA", "TipoDocumento", 2, "Documento", "529.982.247-25", "UF", "RS")
+        Grava("Forcli", False, "Codigo", 7, "Nome", "CARLA", "TipoDocumento", 2, "Documento", "529.982.247-25", "UF", "RS")
         Dim lForm As FrmCliente = AbreCliente()
 
         lForm.txtCodigo.Text = "52998224725"
@@ -172,7 +172,7 @@ Partial Public Class ClienteTests
     <Test>
     Public Sub EnderecosDeEntregaIncluidoAlteradoEExcluido()
         PreparaCadastro()
-        Grava("Forcli", "Codigo", 9, "Nome", "PAULO", "TipoDocumento", 2, "CEP", "95020-000", "UF", "RS", "Fone", "5432221111")
+        Grava("Forcli", False, "Codigo", 9, "Nome", "PAULO", "TipoDocumento", 2, "CEP", "95020-000", "UF", "RS", "Fone", "5432221111")
 
         ' Added as FrmCliente's Incluir opens it: from the customer's CEP and phone.
         Dim lEndereco As New FrmEndereco With {.pbForcliCodigo = 9, .pbTipo = "N", .pbCep = "95020-000", .pbFone = "5432221111", .pbTipoDocumento = 2}
@@ -223,9 +223,9 @@ Partial Public Class ClienteTests
     Public Sub ItensMarcadosDoHistoricoEntramNoNovoPedido()
         PreparaCadastro()
         ServicoLocal.Limpar("ComandaItemObservacao", "TouchObservacao")
-        Grava("Forcli", "Codigo", 11, "Nome", "RITA", "TipoDocumento", 2, "UF", "RS")
-        Grava("TouchObservacao", "Codigo", 3, "Nome", "BORDA RECHEADA", "Valor", 4.5)
-        Grava("ComandaItemObservacao", "Controle", 50, "ControleComanda", 900, "ObservacaoCodigo", 3, "Tipo", 1, "Qtde", 1)
+        Grava("Forcli", False, "Codigo", 11, "Nome", "RITA", "TipoDocumento", 2, "UF", "RS")
+        Grava("TouchObservacao", False, "Codigo", 3, "Nome", "BORDA RECHEADA", "Valor", 4.5)
+        Grava("ComandaItemObservacao", False, "Controle", 50, "ControleComanda", 900, "ObservacaoCodigo", 3, "Tipo", 1, "Qtde", 1)
         Dim lForm As FrmCliente = AbreCliente("11")
 
         ' The rows AtualizaGrid reads from the customer's past orders.

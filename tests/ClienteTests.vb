@@ -39,17 +39,8 @@ Partial Public Class ClienteTests
         Return lTextos
     End Function
 
-    ''' <summary>Writes a row of byTabela from pairs of column and value.</summary>
-    Private Shared Sub Grava(byTabela As String, ParamArray byColunasValores As Object())
-        Dim lRs As New Recordset
-        For i As Integer = 0 To byColunasValores.Length - 1 Step 2
-            lRs.Add(byColunasValores(i), byColunasValores(i + 1))
-        Next
-        Assert.That(ExecuteService("INSERT INTO " & byTabela & " " & lRs.Insert(), "GERAL", Guid.NewGuid, False, False), [Is].True)
-    End Sub
-
     Private Shared Sub GravaNumero(byTabela As String, byColuna As String, byNumero As Integer)
-        Grava(byTabela, byColuna, byNumero)
+        Grava(byTabela, False, byColuna, byNumero)
     End Sub
 
     <Test>

@@ -23,14 +23,6 @@ Public Class ComandaTests
         Return ExecuteServiceID("INSERT INTO Comanda " & lRs.Insert(), "GERAL", Guid.NewGuid, False, False)
     End Function
 
-    Private Sub Grava(byTabela As String, ParamArray byCampos As Object())
-        Dim lRs As New Recordset
-        For i As Integer = 0 To byCampos.Length - 1 Step 2
-            lRs.Add(byCampos(i), byCampos(i + 1))
-        Next
-        Assert.That(ExecuteService("INSERT INTO " & byTabela & " " & lRs.Insert(), "GERAL", Guid.NewGuid, False, False), [Is].True)
-    End Sub
-
     <Test>
     Public Sub ExisteAbertaFechadaEMesaDaComanda()
         GravaItem(10, 3, 100, 1, 0)
@@ -51,9 +43,9 @@ Public Class ComandaTests
 
     <Test>
     Public Sub CartaoBloqueadoEDeMenorDeIdade()
-        Grava("ComandaCadastro", "Codigo", 40, "Bloqueada", 1)
-        Grava("ComandaCadastro", "Codigo", 41, "MenorIdade", 1)
-        Grava("ComandaCadastro", "Codigo", 42)
+        Grava("ComandaCadastro", False, "Codigo", 40, "Bloqueada", 1)
+        Grava("ComandaCadastro", False, "Codigo", 41, "MenorIdade", 1)
+        Grava("ComandaCadastro", False, "Codigo", 42)
 
         Assert.That(VerificaComandaBloqueada(40), [Is].True)
         Assert.That(VerificaComandaBloqueada(42), [Is].False)
@@ -97,8 +89,8 @@ Public Class ComandaTests
 
     <Test>
     Public Sub ProdutoDoCodigoDeBarrasEEtiquetaDePeso()
-        Grava("Produto", "Codigo", 15, "Nome", "Pão")
-        Grava("ProdutoBarra", "Barra", "7891234567895", "Produto", 15)
+        Grava("Produto", False, "Codigo", 15, "Nome", "Pão")
+        Grava("ProdutoBarra", False, "Barra", "7891234567895", "Produto", 15)
 
         Assert.That(BuscaProdutoBarra("7891234567895"), [Is].EqualTo(15))
         Assert.That(BuscaProdutoBarra("15"), [Is].EqualTo(15))
@@ -130,12 +122,12 @@ Public Class ComandaTests
 
     <Test>
     Public Sub EstoqueDiarioDisponivelNaDataDeEntrega()
-        Grava("Produto", "Codigo", 100, "EstoqueDiario", 10)
-        Grava("Produto", "Codigo", 200)
+        Grava("Produto", False, "Codigo", 100, "EstoqueDiario", 10)
+        Grava("Produto", False, "Codigo", 200)
         GravaItem(70, 0, 100, 3, 0)
         ' A delivery for tomorrow does not take today's stock.
         GravaItem(71, 0, 100, 4, 0)
-        Grava("ComandaTeleEntrega", "ComandaTeleEntrega", 71, "DataEntregar", Today.AddDays(1).ToString("yyyy-MM-dd 12:00"))
+        Grava("ComandaTeleEntrega", False, "ComandaTeleEntrega", 71, "DataEntregar", Today.AddDays(1).ToString("yyyy-MM-dd 12:00"))
         glDataEntregar = Today.ToString("yyyy-MM-dd")
 
         Dim lRs As New Recordset

@@ -63,56 +63,6 @@ Friend Class ImpressoraDeTeste
     End Sub
 End Class
 
-''' <summary>Rows the tests write and read, with the program's own calls.</summary>
-Friend Module Linhas
-    ''' <summary>Inserts a row: byCampos are pairs of column and value (texts quoted, numbers as numbers).</summary>
-    Public Function Grava(byTabela As String, byControle As Boolean, ParamArray byCampos() As Object) As Long
-        Dim lRs As New Recordset
-        If byControle Then lRs.Add("Controle", "@Controle", Recordset.TP.SemAspas)
-        For i As Integer = 0 To byCampos.Length - 1 Step 2
-            lRs.Add(CStr(byCampos(i)), byCampos(i + 1), If(TypeOf byCampos(i + 1) Is String, Recordset.TP.Texto, Recordset.TP.Numerico))
-        Next
-        Return ExecuteServiceID("INSERT INTO " & byTabela & " " & lRs.Insert(), "GERAL", Guid.NewGuid, False, False)
-    End Function
-
-    ''' <summary>The first column of the first row of bySql.</summary>
-    Public Function Le(bySql As String) As Object
-        Dim lRs As New Recordset
-        Assert.That(lRs.OpenService(bySql, "X", "GERAL", False, False), [Is].True, bySql)
-        Assert.That(lRs.EOF, [Is].False, bySql)
-        Return lRs.DataTable.Rows(0)(0)
-    End Function
-
-    ''' <summary>The printing settings back to what a terminal has with no settings, in pt-BR.</summary>
-    Public Sub ImpressaoPadrao()
-        Thread.CurrentThread.CurrentCulture = New CultureInfo("pt-BR")
-        glTerminal = 1
-        glUF = ""
-        glVendedor = 0
-        glImprimirComandaTCPIP = False
-        glImprimirValoresETotais = False
-        glImprimirItensNegrito = False
-        glImprimirItensComDuplaAltura = False
-        glImprimirItensComDuplaLargura = False
-        glImprimirAdicionaisNegrito = False
-        glImprimirAdicionaisNovaLinha = False
-        glImprimirObsNegrito = False
-        glImprimirPontilhadoEntreItens = False
-        glImprimirSequencialDia = False
-        glImprimirTituloCabecalhoTCPIP = False
-        glImprimirComandaTCPIPItemAItem = False
-        glImprimirUtensiliosJuntoItensSetor = False
-        glUtilizarProdutoComAreas = False
-        glAvancarCabecalhoLinhas = 0
-        glAvancarRodapeLinhas = 0
-        glCaminhoLogo = ""
-        glImpressoraGeral = 0
-        glTouchTerminalLimiteInferiorComandaInicial = ""
-        glTempoMedioProducao = 0
-        glListUtensilioSetor.Clear()
-        pbComanda = 0
-    End Sub
-End Module
 
 ''' <summary>
 ''' The printing module: tickets sent to a TcpListener on 127.0.0.1 standing for the ESC/POS printer
@@ -424,6 +374,8 @@ Public Class ImpressaoTests
 
         RecusarPedido(951)
         AceitarPedidoAutomatico()
+        ' The sound it starts is stopped by a 6-second timer of the window's dispatcher, which no test runs.
+        TimerRefreshTimeSOMTick(Nothing, EventArgs.Empty)
 
         Assert.That(Le("SELECT StatusPedido FROM ComandaTeleEntrega WHERE ComandaTeleEntrega = 950"), [Is].EqualTo(20))
         Assert.That(Le("SELECT TempoPedido FROM ComandaTeleEntrega WHERE ComandaTeleEntrega = 950"), [Is].EqualTo(35))
@@ -433,3 +385,36 @@ Public Class ImpressaoTests
         Assert.That(Le("SELECT COUNT(*) FROM Comanda WHERE Comanda = 951 AND Encerrada = 1 AND Status = 200"), [Is].EqualTo(2))
     End Sub
 End Class
+
+''' <summary>The printing settings the printing tests start from.</summary>
+Friend Module ConfiguracaoImpressao
+    ''' <summary>The printing settings back to what a terminal has with no settings, in pt-BR.</summary>
+    Public Sub ImpressaoPadrao()
+        Thread.CurrentThread.CurrentCulture = New CultureInfo("pt-BR")
+        glTerminal = 1
+        glUF = ""
+        glVendedor = 0
+        glImprimirComandaTCPIP = False
+        glImprimirValoresETotais = False
+        glImprimirItensNegrito = False
+        glImprimirItensComDuplaAltura = False
+        glImprimirItensComDuplaLargura = False
+        glImprimirAdicionaisNegrito = False
+        glImprimirAdicionaisNovaLinha = False
+        glImprimirObsNegrito = False
+        glImprimirPontilhadoEntreItens = False
+        glImprimirSequencialDia = False
+        glImprimirTituloCabecalhoTCPIP = False
+        glImprimirComandaTCPIPItemAItem = False
+        glImprimirUtensiliosJuntoItensSetor = False
+        glUtilizarProdutoComAreas = False
+        glAvancarCabecalhoLinhas = 0
+        glAvancarRodapeLinhas = 0
+        glCaminhoLogo = ""
+        glImpressoraGeral = 0
+        glTouchTerminalLimiteInferiorComandaInicial = ""
+        glTempoMedioProducao = 0
+        glListUtensilioSetor.Clear()
+        pbComanda = 0
+    End Sub
+End Module

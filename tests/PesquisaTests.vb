@@ -15,21 +15,13 @@ Public Class PesquisaTests
         ServicoLocal.Limpar("ListaPesquisa", "ListaPesquisaItem", "Cidade", "EntradaPadrao")
         glListaPesquisaLikeAtivo = False
 
-        Grava("ListaPesquisa", "Codigo", 1, "NomeLista", "cidade", "Titulo", "Cidades", "[From]", "Cidade", "[Where]", "Cidade.UF = 'RS'", "[Order]", "Nome", "PesquisarPor", "Nome")
-        Grava("ListaPesquisaItem", "CodigoLista", 1, "Ordem", 1, "Numero", 1, "Decimais", "0", "Descricao", "Código", "Tamanho", 90, "Campo", "Codigo")
-        Grava("ListaPesquisaItem", "CodigoLista", 1, "Ordem", 2, "Numero", 0, "Descricao", "Nome", "Tamanho", 300, "Campo", "Nome")
-        Grava("Cidade", "Codigo", 1, "Nome", "Porto Alegre", "UF", "RS")
-        Grava("Cidade", "Codigo", 2, "Nome", "Canoas", "UF", "RS")
-        Grava("Cidade", "Codigo", 3, "Nome", "Porto Velho", "UF", "RO")
-        Grava("Cidade", "Codigo", 4, "Nome", "Portão", "UF", "RS")
-    End Sub
-
-    Private Shared Sub Grava(byTabela As String, ParamArray byCampos As Object())
-        Dim lRs As New Recordset
-        For i As Integer = 0 To byCampos.Length - 1 Step 2
-            lRs.Add(byCampos(i), byCampos(i + 1), If(TypeOf byCampos(i + 1) Is String, Recordset.TP.Texto, Recordset.TP.Numerico))
-        Next
-        Assert.That(ExecuteService("INSERT INTO " & byTabela & " " & lRs.Insert(), "GERAL", Guid.NewGuid, False, False), [Is].True)
+        Grava("ListaPesquisa", False, "Codigo", 1, "NomeLista", "cidade", "Titulo", "Cidades", "[From]", "Cidade", "[Where]", "Cidade.UF = 'RS'", "[Order]", "Nome", "PesquisarPor", "Nome")
+        Grava("ListaPesquisaItem", False, "CodigoLista", 1, "Ordem", 1, "Numero", 1, "Decimais", "0", "Descricao", "Código", "Tamanho", 90, "Campo", "Codigo")
+        Grava("ListaPesquisaItem", False, "CodigoLista", 1, "Ordem", 2, "Numero", 0, "Descricao", "Nome", "Tamanho", 300, "Campo", "Nome")
+        Grava("Cidade", False, "Codigo", 1, "Nome", "Porto Alegre", "UF", "RS")
+        Grava("Cidade", False, "Codigo", 2, "Nome", "Canoas", "UF", "RS")
+        Grava("Cidade", False, "Codigo", 3, "Nome", "Porto Velho", "UF", "RO")
+        Grava("Cidade", False, "Codigo", 4, "Nome", "Portão", "UF", "RS")
     End Sub
 
     ''' <summary>Runs byAcao on the first open form of type T once the modal loop runs.</summary>

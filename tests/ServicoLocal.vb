@@ -66,3 +66,26 @@ Public Class ServicoLocal
         Next
     End Sub
 End Class
+
+''' <summary>Rows the tests write and read, with the program's own calls.</summary>
+Friend Module Linhas
+    ''' <summary>Inserts a row: byCampos are pairs of column and value (texts quoted, numbers as numbers).</summary>
+    Public Function Grava(byTabela As String, byControle As Boolean, ParamArray byCampos() As Object) As Long
+        Dim lRs As New Recordset
+        If byControle Then lRs.Add("Controle", "@Controle", Recordset.TP.SemAspas)
+        For i As Integer = 0 To byCampos.Length - 1 Step 2
+            lRs.Add(CStr(byCampos(i)), byCampos(i + 1), If(TypeOf byCampos(i + 1) Is String, Recordset.TP.Texto, Recordset.TP.Numerico))
+        Next
+        Dim lID As Long = ExecuteServiceID("INSERT INTO " & byTabela & " " & lRs.Insert(), "GERAL", Guid.NewGuid, False, False)
+        Assert.That(lID, [Is].GreaterThan(0), byTabela)
+        Return lID
+    End Function
+
+    ''' <summary>The first column of the first row of bySql.</summary>
+    Public Function Le(bySql As String) As Object
+        Dim lRs As New Recordset
+        Assert.That(lRs.OpenService(bySql, "X", "GERAL", False, False), [Is].True, bySql)
+        Assert.That(lRs.EOF, [Is].False, bySql)
+        Return lRs.DataTable.Rows(0)(0)
+    End Function
+End Module
