@@ -18,11 +18,8 @@ Public Class FrmPesquisa
         Me.Text = pbPesquisa.wsCaption
         If Trim(Text1.Text) <> "" And pbPesquisa.glPesquisarPor <> "" Then
             lWhere = If(lWhere = "", " WHERE ", lWhere & " AND ") & pbPesquisa.glPesquisarPor
-            If pbPesquisa.glLike Then
-                lWhere = lWhere & " LIKE " & ValorSQL("%" & Trim(Text1.Text) & "%", Recordset.TP.Texto)
-            Else
-                lWhere = lWhere & " = " & ValorSQL(Trim(Text1.Text), Recordset.TP.Texto)
-            End If
+            ' With the like setting the field holds the text typed, without it the field starts with it.
+            lWhere = lWhere & " LIKE " & ValorSQL(If(pbPesquisa.glLike, "%", "") & Trim(Text1.Text) & "%", Recordset.TP.Texto)
         End If
 
         OpenService(lRs, pbPesquisa.mSelect & lWhere & pbPesquisa.glSql3, "Pesquisa", "GERAL", True, True, 0)

@@ -198,16 +198,22 @@ Module Module1
         Return lDado
     End Function
 
-    ''' <summary>byValor written into SQL by its TP, the way Recordset.Add writes it.</summary>
+    ''' <summary>
+    ''' byValor written into SQL by its TP: text quoted with each ' doubled; a number in invariant
+    ''' form, or an expression such as @Controle as it is.
+    ''' </summary>
     Public Function ValorSQL(byValor As Object, byTipo As Recordset.TP) As String
-        Dim lValor As New Recordset
-        lValor.Add("V", byValor, byTipo)
-        Return Mid(lValor.Update(), Len("SET V = ") + 1)
+        If byValor Is Nothing OrElse IsDBNull(byValor) Then Return "NULL"
+        If byTipo = Recordset.TP.Texto Then Return "'" & CStr(byValor).Replace("'", "''") & "'"
+        If TypeOf byValor Is Boolean Then Return If(CBool(byValor), "1", "0")
+        If IsNumeric(byValor) Then Return CDec(byValor).ToString(Globalization.CultureInfo.InvariantCulture)
+        If TypeOf byValor Is String AndAlso Trim(byValor) <> "" Then Return CStr(byValor)
+        Return "0"
     End Function
 
     ''' <summary>
     ''' Reads this terminal's settings from the registry (its number, keyboard, auto-weigh), the
-    ''' screen size and the company row, and points the TextBoxEx lookups at the service.
+    ''' screen size and the company row.
     ''' </summary>
     Public Sub Inicia()
         glTerminal = glCommander.ValNull(ConfiguracaoTerminal("TouchTerminalVendaTerminal"), 1)
@@ -225,12 +231,6 @@ Module Module1
 
         glTblEmpresa.OpenService("SELECT * FROM Empresa", "Empresa", "GERAL")
         If Not glTblEmpresa.EOF Then glUF = glCommander.ValNull(glTblEmpresa.Fields("UF"), "")
-
-        TextBoxEx.TextBoxEx.Consulta = Function(bySql As String, byBase As String)
-                                           Dim lTabela As New Recordset
-                                           lTabela.OpenService(bySql, "", byBase)
-                                           Return lTabela
-                                       End Function
     End Sub
 
     ''' <summary>

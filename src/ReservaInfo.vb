@@ -189,7 +189,7 @@ Public Class ReservaInfo
 
     ''' <summary>Deletes the booking: its rows free the tables again.</summary>
     Private Sub ExcluirReserva()
-        Service.ExecuteService("DELETE FROM ComandaReserva " & WhereReserva(), "GERAL", Guid.NewGuid(), False, True)
+        Service.ExclusaoService("ComandaReserva", Replace(WhereReserva(), "'", "''"))
     End Sub
 
     Public Sub CarregaOpcoes()

@@ -192,7 +192,7 @@ Err_Handler:
 
         ' The booking is written only when this lookup has no row. Any row means a booking under
         ' this name already exists.
-        mTblReserva.OpenService("SELECT Ambiente, Turno, Agendamento, Cliente, QtdePessoas, Observacao, Status FROM ComandaReserva " &
+        mTblReserva.OpenService("SELECT Cliente FROM ComandaReserva " &
                                 "WHERE Cliente = " & ValorSQL(txtCliente.Text, CentralCompumate.Net.Recordset.TP.Texto) & " AND Agendamento BETWEEN " &
                                 ValorSQL(lDataIniSQL, CentralCompumate.Net.Recordset.TP.Texto) & " AND " & ValorSQL(lDataFimSQL, CentralCompumate.Net.Recordset.TP.Texto), "ComandaReserva", "GERAL")
         If mTblReserva.EOF() Then
@@ -202,13 +202,6 @@ Err_Handler:
 
         Else
             ExibeMensagem("Já existe reserva com este nome!", TipoMensagemMSGBOX.OK, TipoMensagemIconeMSGBOX.Informacao)
-            ' That booking is shown, where its status can be changed or it can be cancelled.
-            Dim lAgendamento As Date = mTblReserva.Fields("Agendamento")
-            Dim lInfo As New ReservaInfo With {.Owner = Me, .pbData = pbData, .pbAmbiente = mTblReserva.Fields("Ambiente"), .pbTurno = mTblReserva.Fields("Turno"),
-                                               .pbCliente = mTblReserva.Fields("Cliente"), .pbAgendamento = lAgendamento, .pbAgendamentoData = lAgendamento.ToString("dd/MM/yyyy"),
-                                               .pbAgendamentoHora = lAgendamento.ToString("HH:mm"), .pbQtdePessoas = mTblReserva.Fields("QtdePessoas"),
-                                               .pbObs = mTblReserva.Fields("Observacao"), .pbStatus = mTblReserva.Fields("Status")}
-            lInfo.ShowDialog()
         End If
     End Sub
 

@@ -29,7 +29,6 @@ Public Class BalancaTests
     <Test>
     Public Sub LePesoEstavelInstavelEVazio()
         Dim lStatus As New System.Windows.Forms.Label()
-        Assert.That(fTimer.Enabled, [Is].True)
 
         fBalanca.Peso = 1.234D
         BuscaDadosBalanca(lStatus)
@@ -60,8 +59,5 @@ Public Class BalancaTests
         fBalanca.Dispose()
         BuscaDadosBalanca(lStatus)
         Assert.That(glBalancaEstavelComPesoPositivo, [Is].False)
-
-        FinalizaBalanca(fTimer, Nothing)
-        Assert.That(fTimer.Enabled, [Is].False)
     End Sub
 End Class

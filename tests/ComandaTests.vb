@@ -77,6 +77,23 @@ Public Class ComandaTests
     End Sub
 
     <Test>
+    Public Sub EntregaNoBalcaoPassaOItemDe30Para40()
+        Dim lItem As Long = GravaItem(60, 0, 100, 1, 0)
+        GravaItem(60, 0, 200, 1, 0)
+        ExecuteService("UPDATE Comanda SET Status = 30 WHERE Comanda = 60", "GERAL", Guid.NewGuid, False, False)
+
+        EntregaItemComanda(lItem)
+
+        Dim lRs As New Recordset
+        lRs.OpenService("SELECT Status, DataEntrega FROM Comanda WHERE Comanda = 60 ORDER BY Produto", "Comanda", "GERAL", False, False)
+        Assert.That(lRs.Fields("Status"), [Is].EqualTo(40))
+        Assert.That(CDate(lRs.Fields("DataEntrega")), [Is].EqualTo(Now).Within(1).Minutes)
+        lRs.MoveNext()
+        Assert.That(lRs.Fields("Status"), [Is].EqualTo(30))
+        Assert.That(lRs.Fields("DataEntrega"), [Is].EqualTo(DBNull.Value))
+    End Sub
+
+    <Test>
     Public Sub DigitoVerificadorEAN13()
         Assert.That(CalculateCheckSum("7891234567895", False), [Is].True)
         Assert.That(CalculateCheckSum("7891234567894", False), [Is].False)

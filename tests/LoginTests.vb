@@ -57,17 +57,12 @@ Public Class LoginTests
         GravaEnderecoNoFormulario(ServicoLocal.URL)
 
         Assert.That(GetSetting(Process.GetCurrentProcess.ProcessName, "Conexao", "ConexaoURL", ""), [Is].EqualTo(ServicoLocal.URL))
-        Dim lURL As String = ""
-        Assert.That(glCommander.CarregarConexao(lURL), [Is].True)
-        Assert.That(lURL, [Is].EqualTo(ServicoLocal.URL))
-
-        ' At the next start the login writes Conexao.ini again from the registry.
-        File.Delete(Path.Combine(glCommander.Path, "Conexao.ini"))
+        ' At the next start the login writes Conexao.ini again from the registry, and checks it.
+        Dim lIni As String = Path.Combine(glCommander.Path, "Conexao.ini")
+        File.Delete(lIni)
         FrmLogin.CriaConexaoINI()
+        Assert.That(File.ReadAllLines(lIni), [Is].EqualTo({"[SERVICE]", "URL=" & ServicoLocal.URL}))
         glCommander.URL = ""
-        Assert.That(glCommander.CarregarConexao(lURL), [Is].True)
-        Assert.That(glCommander.URL, [Is].EqualTo(ServicoLocal.URL))
-
         Using lLogin As New FrmLogin
             Assert.That(lLogin.ValidarConexao(), [Is].True)
         End Using

@@ -58,10 +58,10 @@ Public Class PesquisaTests
         Using lTimer As Timer = AgeNoFormulario(Of FrmPesquisa)(
             Sub(f)
                 lVistos.Add(f.Text & "|" & f.grdLista.Columns(0).HeaderText & "|" & f.grdLista.Columns(1).HeaderText & "|" & Nomes(f))
-                ' Without LIKE the name must be the whole name.
+                ' Without LIKE the name must start with the text.
                 f.Text1.Text = "Porto"
                 lVistos.Add(f.ExecutaComando() & "|" & Nomes(f))
-                f.Text1.Text = "Canoas"
+                f.Text1.Text = "Alegre"
                 lVistos.Add(f.ExecutaComando() & "|" & Nomes(f))
                 ' The touch entry: the command bar's text is searched, and it closes on rows found.
                 f.pbPesquisa.glLike = True
@@ -77,8 +77,8 @@ Public Class PesquisaTests
         End Using
 
         Assert.That(lVistos, [Is].EqualTo({"Cidades|Código|Nome|Canoas,Porto Alegre,Portão",
+                                            "True|Porto Alegre",
                                             "False|",
-                                            "True|Canoas",
                                             "True|Port|Porto Alegre,Portão"}))
         Assert.That(lPesquisa.glCodigo, [Is].EqualTo("4"))
     End Sub

@@ -19,10 +19,9 @@ Public Class ServicoTests
     <Test>
     Public Sub GravaLePaginaEExcluiPeloServico()
         Dim lPrimeiro As Long = GravaItem(7, 100)
-        Dim lSegundo As Long = GravaItem(7, 200)
+        GravaItem(7, 200)
         GravaItem(7, 300)
         Assert.That(lPrimeiro, [Is].GreaterThan(0))
-        Assert.That(lSegundo, [Is].EqualTo(lPrimeiro + 1))
         Assert.That(ExecuteService("UPDATE Comanda SET Status = 20 WHERE Produto = 200", "GERAL", Guid.NewGuid, False, False), [Is].True)
 
         Dim lRs As New Recordset

@@ -2,8 +2,8 @@
 ' A System.Windows.Forms.TextBox with what the program's forms rely on: the focus, normal and
 ' required background colours, Enter (and Up) moving the focus when SimularEnter is set, a numbers-
 ' only mode, a fill-in mask such as "__:__", the default value, the required and minimum-length
-' check (Verifica) and the look-up of the typed code (ProcuraCadastro) through the Shared hook
-' Consulta, which the program points at its own service.
+' check (Verifica) and the look-up of the typed code (ProcuraCadastro) through the program's own
+' OpenService (module MyExtensions), found at run time.
 Imports System.Drawing
 Imports System.Globalization
 Imports System.Windows.Forms
@@ -23,11 +23,14 @@ Namespace TextBoxEx
         ''' <summary>In a mask, each of these is a place to fill; every other character is fixed.</summary>
         Private Const LUGAR_MASCARA As Char = "_"c
 
-        ''' <summary>
-        ''' Runs a SELECT for ProcuraCadastro: (sql, base) -> the rows. The program sets it once at
-        ''' start to its own service path.
-        ''' </summary>
-        Public Shared Property Consulta As Func(Of String, String, Recordset)
+        ''' <summary>Runs a SELECT for ProcuraCadastro on database byBase through the program's OpenService.</summary>
+        Private Shared Function Consulta(bySql As String, byBase As String) As Recordset
+            Dim lTipo As Type = AppDomain.CurrentDomain.GetAssemblies().Select(Function(a) a.GetType("TouchTerminalVenda.MyExtensions")).FirstOrDefault(Function(t) t IsNot Nothing)
+            If lTipo Is Nothing Then Throw New InvalidOperationException("OpenService do programa não foi encontrado: não há como procurar o cadastro.")
+            Dim lTabela As New Recordset
+            lTipo.GetMethod("OpenService").Invoke(Nothing, New Object() {lTabela, bySql, "", byBase, False, True, 0})
+            Return lTabela
+        End Function
 
         Private fBackColorFocus As Color = Color.Empty
         Private fBackColorNormal As Color = SystemColors.Window
@@ -132,7 +135,7 @@ Namespace TextBoxEx
         Protected Overrides Sub OnLostFocus(e As EventArgs)
             fFocado = False
             AtualizaCor()
-            If Not String.IsNullOrEmpty(Sql) AndAlso Not String.IsNullOrEmpty(Base) AndAlso Consulta IsNot Nothing Then ProcuraCadastro()
+            If Not String.IsNullOrEmpty(Sql) AndAlso Not String.IsNullOrEmpty(Base) Then ProcuraCadastro()
             MyBase.OnLostFocus(e)
         End Sub
 
@@ -365,10 +368,7 @@ Namespace TextBoxEx
             If Not String.IsNullOrEmpty(Sql) AndAlso Not Vazio() Then lValor = ValorSql()
 
             If lValor IsNot Nothing Then
-                If Consulta Is Nothing Then
-                    Throw New InvalidOperationException("TextBoxEx.Consulta não foi definido: não há como procurar o cadastro.")
-                End If
-                Tabela = If(Consulta(Sql.Replace("?", lValor), Base), New Recordset)
+                Tabela = Consulta(Sql.Replace("?", lValor), Base)
                 Existe = Not Tabela.EOF
             End If
 
