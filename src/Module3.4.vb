@@ -199,20 +199,6 @@ Partial Module Module3
                 TotalAlturaItens = TotalAlturaItens + 3
             End If
 
-            Dim strLetraItem As String = rsComanda.Fields("Unidade")
-
-            ' The unit prefix, as "(unit) ", is printed only for BalancaTipo "P" and only on
-            ' conference copies.
-            If UCase(rsComanda.Fields("BalancaTipo")) <> "P" Then
-                strLetraItem = ""
-            Else
-                If byConferencia = True Then
-                    strLetraItem = MudaFonte_ESC_POS("(" & strLetraItem & ") ", True, glImprimirItensComDuplaAltura, glImprimirItensComDuplaLargura)
-                Else
-                    strLetraItem = ""
-                End If
-            End If
-
             ' Rewinds the recordset after the width loop so the item loop starts at the first row.
             rsComanda.MoveFirst()
 
@@ -223,6 +209,19 @@ Partial Module Module3
                     ' With dotted separators, each item gets its own width: its quantity length
                     ' plus 3.
                     TotalAlturaItens = Len(rsComanda.Fields("Quantidade").ToString()) + 3
+                End If
+                Dim strLetraItem As String = rsComanda.Fields("Unidade")
+
+                ' The unit prefix, as "(unit) ", is printed only for BalancaTipo "P" and only on
+                ' conference copies.
+                If UCase(rsComanda.Fields("BalancaTipo")) <> "P" Then
+                    strLetraItem = ""
+                Else
+                    If byConferencia = True Then
+                        strLetraItem = MudaFonte_ESC_POS("(" & strLetraItem & ") ", True, glImprimirItensComDuplaAltura, glImprimirItensComDuplaLargura)
+                    Else
+                        strLetraItem = ""
+                    End If
                 End If
                 ' Conference copies pass the order number and add nothing to TotalGeral. Sector
                 ' copies pass 0 and sum ValorUnitario as stored on each row.
@@ -245,6 +244,9 @@ Partial Module Module3
                 lgI = lgI + 1
                 rsComanda.MoveNext()
             Loop
+
+            ' Back to the first row: the order's own fields below are read from it.
+            rsComanda.MoveFirst()
 
             ' Removes the trailing line break left after the last of several items.
             If rsComanda.RecordCount > 1 Then
@@ -323,8 +325,6 @@ Partial Module Module3
             End If
 
             byRetorno = byRetorno & StrDup(48, "-") & vbCrLf
-
-            rsComanda.MoveFirst()
 
             byRetorno = byRetorno & MontaRodapeImpressaoTCPIP(Now, bySetor, byTerminal)
 

@@ -191,17 +191,6 @@ Partial Module Module3
                 ValorMaxQuantidadeColuna1 = ValorMaxQuantidadeColuna1 + 3
             End If
 
-            lsUnidade = rs.Fields("Unidade")
-            ' Only scale products sold by weight (BalancaTipo "P") on conference tickets get the
-            ' "(unit) " prefix, in the item font.
-            If UCase(rs.Fields("BalancaTipo")) <> "P" Then
-                lsUnidade = "" 'se não for produto de balança por KG não coloca KG antes do item
-            ElseIf byConferencia Then
-                lsUnidade = MudaFonte_ESC_POS("(" & lsUnidade & ") ", True, glImprimirItensComDuplaAltura, glImprimirItensComDuplaLargura)
-            Else
-                lsUnidade = ""
-            End If
-
             rs.MoveFirst()
             j = 1
             Do While rs.EOF = False
@@ -209,6 +198,16 @@ Partial Module Module3
                     ' With dotted separators each item is its own block, so each one uses its own
                     ' quantity width instead of the shared one.
                     ValorMaxQuantidadeColuna1 = Len(rs.Fields("Quantidade").ToString) + 3  'Através do sequencíal máximo funcionavam 3 dígitos, agora são atribuidos 4.
+                End If
+                lsUnidade = rs.Fields("Unidade")
+                ' Only scale products sold by weight (BalancaTipo "P") on conference tickets get the
+                ' "(unit) " prefix, in the item font.
+                If UCase(rs.Fields("BalancaTipo")) <> "P" Then
+                    lsUnidade = "" 'se não for produto de balança por KG não coloca KG antes do item
+                ElseIf byConferencia Then
+                    lsUnidade = MudaFonte_ESC_POS("(" & lsUnidade & ") ", True, glImprimirItensComDuplaAltura, glImprimirItensComDuplaLargura)
+                Else
+                    lsUnidade = ""
                 End If
                 If byConferencia Then
                     Texto = Texto & MontaAdicionaisObservacaoImpressaoTCPIP(rs.Fields("Quantidade"), lsUnidade & rs.Fields("Item"), ValorMaxQuantidadeColuna1, rs.Fields("Adicionais"), rs.Fields("Observacao"), rs.RecordCount, 37, rs.Fields("ValorUnitario"), byComandaVemBuscar, rs.Fields("SequencialDia"))
@@ -231,6 +230,8 @@ Partial Module Module3
                 j = j + 1
                 rs.MoveNext()
             Loop
+            ' Back to the first row: the order's own fields below are read from it.
+            rs.MoveFirst()
             If rs.RecordCount > 1 Then
                 ' Each item ends with an extra vbNewLine. Cutting 2 characters removes that
                 ' trailing CRLF so no blank line comes before the totals.
@@ -315,8 +316,6 @@ Partial Module Module3
 
 
             Texto = Texto & StrDup(48, "-") & vbNewLine
-
-            rs.MoveFirst()
 
             '30.10.2014 - Correção de capturar Transferência do mesmo setor indepontende do local do qual saiu
             Texto = Texto & MontaRodapeImpressaoTCPIP(CDate(Now), bySetor, byTerminal)
