@@ -381,11 +381,12 @@ Partial Module Module3
                     byValorMax = Len(rs.Fields("Quantidade").ToString) + 3
 
                     If glImprimirValoresETotais Then
-                        ' For UF "SC" the item value is sent as 0 and is not added to the total in
-                        ' per-item mode. The grouped mode below has no such exception.
+                        ' Each ticket's total is its own item's value. For UF "SC" the item value
+                        ' is sent as 0 and the total stays 0. The grouped mode below has no such
+                        ' exception.
                         If glUF <> "SC" Then
                             byStrPrint &= MontaAdicionaisObservacaoImpressaoTCPIP(rs.Fields("Quantidade"), rs.Fields("Item"), byValorMax, rs.Fields("Adicionais"), rs.Fields("Observacao"), 1, 48, rs.Fields("ValorUnitario"), 0, rs.Fields("SequencialDia"), "", True, rs.Fields("ValorProduto"))
-                            byValorTotal += rs.Fields("ValorUnitario")
+                            byValorTotal = rs.Fields("ValorUnitario")
                         Else
                             byStrPrint &= MontaAdicionaisObservacaoImpressaoTCPIP(rs.Fields("Quantidade"), rs.Fields("Item"), byValorMax, rs.Fields("Adicionais"), rs.Fields("Observacao"), 1, 48, 0, 0, rs.Fields("SequencialDia"), "", True, rs.Fields("ValorProduto"))
                         End If
