@@ -287,7 +287,7 @@ Partial Module Module3
         ' removes it again with Replace.
         glSQL1 = glSQL1 & "Comanda.Encerrada, Comanda.Data, case isnull(Comanda.Observacao,'') when '' then '' else CHAR(13)+CHAR(10) + Comanda.Observacao end as Observacao, "
         glSQL1 = glSQL1 & "case " & glSQL2 & " when '' then '' else CHAR(13)+CHAR(10) + " & glSQL2 & " end as Adicionais "
-        glSQL1 = glSQL1 & ",TouchSetorProduto.Setor "
+        glSQL1 = glSQL1 & ",TouchSetorProduto.Setor, Comanda.SequencialDia "
         glSQL1 = glSQL1 & "from Comanda "
         glSQL1 = glSQL1 & "inner Join Produto on Produto.Codigo = Comanda.Produto "
         glSQL1 = glSQL1 & "left Join TouchSetorProduto on TouchSetorProduto.Produto = Comanda.Produto and TouchSetorProduto.Terminal = " & glTerminal & " "
@@ -297,7 +297,7 @@ Partial Module Module3
         ' Only products mapped to this sector for glTerminal are printed, so a sector with no
         ' items returns just a line break.
         glSQL1 = glSQL1 & "and Setor = " & bySetor & " "
-        glSQL1 = glSQL1 & "group by Comanda.Controle, Produto.Nome, Comanda.Comanda, Comanda.Mesa, Comanda.Produto, Comanda.Quantidade, Comanda.QuantidadePaga, Comanda.ValorUnitario, Comanda.Encerrada, Comanda.Data, Comanda.Observacao, TouchSetorProduto.Setor "
+        glSQL1 = glSQL1 & "group by Comanda.Controle, Produto.Nome, Comanda.Comanda, Comanda.Mesa, Comanda.Produto, Comanda.Quantidade, Comanda.QuantidadePaga, Comanda.ValorUnitario, Comanda.Encerrada, Comanda.Data, Comanda.Observacao, TouchSetorProduto.Setor, Comanda.SequencialDia "
         rsComandaItens.OpenService(glSQL1, "Comanda", "GERAL", False, True, 0)
         If Not rsComandaItens.EOF Then
             If glImprimirTituloCabecalhoTCPIP Then
@@ -313,7 +313,7 @@ Partial Module Module3
             pbQtdeDigitos = pbQtdeDigitos + 3
             rsComandaItens.MoveFirst()
             While Not rsComandaItens.EOF
-                pbMontagem = pbMontagem & MontaAdicionaisObservacaoImpressaoTCPIP(rsComandaItens.Fields("Quantidade"), rsComandaItens.Fields("Item"), pbQtdeDigitos, rsComandaItens.Fields("Adicionais"), rsComandaItens.Fields("Observacao"), rsComandaItens.RecordCount, , , , rsComandaItens.Fields("SequencialDia"))
+                pbMontagem = pbMontagem & MontaAdicionaisObservacaoImpressaoTCPIP(rsComandaItens.Fields("Quantidade"), rsComandaItens.Fields("Item"), pbQtdeDigitos, rsComandaItens.Fields("Adicionais"), rsComandaItens.Fields("Observacao"), rsComandaItens.RecordCount, , rsComandaItens.Fields("ValorUnitario"), , rsComandaItens.Fields("SequencialDia"))
 
                 ' Rows are separated by a blank line when there are several. The last one is
                 ' trimmed below so the dashed line follows directly.
