@@ -58,9 +58,9 @@ Partial Module Module3
                 If glImprimirQRCodeNaConferencia Or glImprimirBarcodeNaConferencia Then
                     StrImpressao = AcrescentarFechamentoComando(StrImpressao)
                     ' The barcode or QR code is put in front of the check after the closing
-                    ' command has been added to the body, and it is always built from the delivery
-                    ' number, even when printing a pickup check.
-                    StrImpressao = Print_BARCODE_1D_2D(byComandaTeleEntrega, glImprimirBarcodeNaConferencia, glImprimirQRCodeNaConferencia, rst.Fields("MarcaModelo")) & StrImpressao
+                    ' command has been added to the body, and it is built from the number of the
+                    ' order printed: the delivery number, or the pickup number when that is 0.
+                    StrImpressao = Print_BARCODE_1D_2D(If(byComandaTeleEntrega <> 0, byComandaTeleEntrega, byComandaVemBuscar), glImprimirBarcodeNaConferencia, glImprimirQRCodeNaConferencia, rst.Fields("MarcaModelo")) & StrImpressao
                     'Uso esta linha pois qdo coexistir a impressão de um qrcode junto à uma linha pontilhada, haverá desalinhamento
                     StrImpressao = CorrigePrimeiraLinhaPontilhadoElginBematech(StrImpressao)
 
