@@ -22,7 +22,7 @@ Module Service
 
         Dim Sql As String
 
-        Sql = String.Format("EXEC Exclusao '{0}', '{1}', '{2}', {3}", byBase, byTabela, byWhere, glUsuario)
+        Sql = String.Format("EXEC Exclusao {0}, {1}, {2}, {3}", ValorSQL(byBase, Recordset.TP.Texto), ValorSQL(byTabela, Recordset.TP.Texto), ValorSQL(byWhere, Recordset.TP.Texto), ValorSQL(glUsuario, Recordset.TP.Numerico))
 
         If Not ExecuteService(Sql, byBase, Guid.NewGuid, False, True) Then
             Return False
