@@ -344,6 +344,18 @@ Public Class ImpressaoTests
     End Sub
 
     <Test>
+    Public Sub ConferenciaVemBuscarComCodigoDoPedido()
+        Using lGeral As ImpressoraDeTeste = ImpressoraGeral()
+            glImprimirBarcodeNaConferencia = True
+
+            Imprimir_Conferencia_Comanda_TeleEntrega_VemBuscar(0, 77, True)
+
+            ' No delivery number: the barcode carries the pickup order's number.
+            Assert.That(lGeral.Textos(1).Single(), [Does].Contain(GS & "kI" & Chr(4) & "{A77"))
+        End Using
+    End Sub
+
+    <Test>
     Public Sub TransferenciasEntreMesas()
         Using lGeral As ImpressoraDeTeste = ImpressoraGeral()
             GravaProdutos()
@@ -412,6 +424,7 @@ Friend Module ConfiguracaoImpressao
         glAvancarRodapeLinhas = 0
         glCaminhoLogo = ""
         glImpressoraGeral = 0
+        glImprimirBarcodeNaConferencia = False
         glTouchTerminalLimiteInferiorComandaInicial = ""
         glTempoMedioProducao = 0
         glListUtensilioSetor.Clear()
