@@ -12,10 +12,10 @@ Partial Module Module3
 
             For Each utensilio As Object In grupoSetor
 
-                imprimeConta = imprimeConta & vbCrLf & MontaAdicionaisObservacaoImpressaoTCPIP(utensilio.Qtde, utensilio.Utensilio, Len(utensilio.Qtde.ToString) + 3, "", "", 1, 48, 0, 0, 0, "", False, 0)
-                ' No dashes follow the first item; each later item is followed by 48 dashes, the
-                ' width passed above.
+                ' Each item but the first is preceded by 48 dashes, the width passed below, so
+                ' the dashes fall only between items.
                 If glImprimirPontilhadoEntreItens And itemCont > 0 Then imprimeConta = imprimeConta & StrDup(48, "-") & vbCrLf
+                imprimeConta = imprimeConta & vbCrLf & MontaAdicionaisObservacaoImpressaoTCPIP(utensilio.Qtde, utensilio.Utensilio, Len(utensilio.Qtde.ToString) + 3, "", "", 1, 48, 0, 0, 0, "", False, 0)
 
                 itemCont += 1
 

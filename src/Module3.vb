@@ -216,9 +216,10 @@ Partial Module Module3
         While Linha < bmData.Height
             Dim bytesImagem() As Byte
 
+            ' Each band starts after byPixelsCentralizar spaces, which centre the image on the line.
             If byPixelsCentralizar > 0 Then
-                For x = 0 To byPixelsCentralizar
-                    binWriter.Write(1)
+                For x = 1 To byPixelsCentralizar
+                    binWriter.Write(CChar(" "))
                 Next
             End If
 

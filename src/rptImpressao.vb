@@ -553,7 +553,7 @@ Class PilhaADD
 
         'desenha linha
         If Pilha.Item(posLinha).Pen IsNot Nothing Then
-            Relatorio.Graphics.DrawLine(Pilha.Item(posLinha).Pen, Pilha.Item(posLinha).X1, Pilha.Item(posLinha).Y1, Pilha.Item(posLinha).X2, Pilha.Item(posLinha).Y2)
+            Relatorio.Graphics.DrawLine(Pilha.Item(posLinha).Pen, Pilha.Item(posLinha).X1, Pilha.Item(posLinha).Y1 - descontaPagina, Pilha.Item(posLinha).X2, Pilha.Item(posLinha).Y2 - descontaPagina)
         End If
 
         posLinha += 1

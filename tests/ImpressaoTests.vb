@@ -1,3 +1,5 @@
+Imports System.Drawing
+Imports System.Drawing.Printing
 Imports System.Globalization
 Imports System.IO
 Imports System.Net
@@ -220,9 +222,37 @@ Public Class ImpressaoTests
         glListUtensilioSetor.Add(New Classes.UtensilioSetor With {.Qtde = 1, .Utensilio = "FACA", .Setor = 1})
         glImprimirPontilhadoEntreItens = True
         Assert.That(MontaImpressaoUtensiliosSTR(1), [Is].EqualTo(
-            vbCrLf & "2 x GARFO" & vbCrLf &
-            vbCrLf & "1 x FACA" & vbCrLf & StrDup(48, "-") & vbCrLf))
+            vbCrLf & "2 x GARFO" & vbCrLf & StrDup(48, "-") & vbCrLf &
+            vbCrLf & "1 x FACA" & vbCrLf))
         Assert.That(MontaImpressaoUtensiliosSTR(3), [Is].EqualTo(""))
+    End Sub
+
+    <Test>
+    Public Sub LogotipoCentralizadoComEspacos()
+        Using lLogo As New Bitmap(8, 24)
+            Dim lBytes As Byte() = ConvertImagetoBytes(lLogo, 2)
+            ' ESC @, ESC 3 24, the two spaces that centre the band, ESC * 33 and the width 8, 0.
+            Assert.That(lBytes.Take(12), [Is].EqualTo(New Byte() {27, 64, 27, 51, 24, 32, 32, 27, 42, 33, 8, 0}))
+            ' One band: 8 columns of 3 bytes, CR LF, then ESC 3 30.
+            Assert.That(lBytes.Length, [Is].EqualTo(12 + 24 + 2 + 3))
+        End Using
+    End Sub
+
+    <Test>
+    Public Sub LinhasDoTicketDaBalancaNaPaginaEmQueCaem()
+        ' Page 1 holds 100 units; page 2 starts at the entry at 110, so a line at 150 is drawn 40
+        ' units down page 2.
+        Dim lPilha As New PilhaADD With {.maxHeight = 100}
+        lPilha.Clear()
+        lPilha.DrawString("", Nothing, Nothing, 0, 110, Nothing)
+        lPilha.DrawLine(Pens.Black, 0, 150, 50, 150)
+        Using lPagina As New Bitmap(60, 100), lGrafico As Graphics = Graphics.FromImage(lPagina)
+            lGrafico.Clear(Color.White)
+            Dim lEvento As New PrintPageEventArgs(lGrafico, Rectangle.Empty, Rectangle.Empty, Nothing)
+            Assert.That(lPilha.PintaLinha(lEvento), [Is].False)
+            Assert.That(lPilha.PintaLinha(lEvento) AndAlso lPilha.PintaLinha(lEvento), [Is].True)
+            Assert.That(Enumerable.Range(0, 100).Where(Function(y) lPagina.GetPixel(10, y).R < 200), [Is].Not.Empty.And.All.InRange(39, 41))
+        End Using
     End Sub
 
     <Test>
