@@ -41,6 +41,8 @@ Module rptImpressao
         fAlinhamentoCentro.Alignment = StringAlignment.Center
         fAlinhamentoDireita.Alignment = StringAlignment.Far
 
+        ' The pen and fonts never change, so they are made once and kept for every ticket.
+        If fCaneta IsNot Nothing Then Exit Sub
         fCaneta = New Pen(Brushes.Black)
         fFonteArial8 = New Font("Arial", 8)
         fFonteArialBold6 = New Font("Arial", 6, FontStyle.Bold)
@@ -89,6 +91,8 @@ Module rptImpressao
         Try
 
             byDoc.PrinterSettings.PrinterName = glImpressora_Local_USB
+            ' Setting an unknown name does not raise; the settings only turn invalid.
+            If Not byDoc.PrinterSettings.IsValid Then Throw New InvalidPrinterException(byDoc.PrinterSettings)
 
         Catch byException As Exception
 
@@ -143,6 +147,8 @@ Module rptImpressao
         Else
             byDoc.Print()
         End If
+        byVisualiza.Dispose()
+        byDoc.Dispose()
 
         ImprimirTexto = True
 
@@ -162,8 +168,8 @@ Module rptImpressao
 
         Dim byWidthImpressao As Integer = byWidth
 
-        ' Called before every layout, so fonts and formats are recreated per ticket. The left
-        ' format keeps its default Near alignment.
+        ' Called before every layout; the fonts are made on the first. The left format keeps its
+        ' default Near alignment.
         CarregaVariaveis()
 
         ' Content is laid out for at most 285 units of width, whatever the paper size.
@@ -518,10 +524,10 @@ Class PilhaADD
 
         Dim posHeight As Single = Pilha.Item(posLinha).Y - descontaPagina
 
-        ' An entry fits only if its Width plus its page-relative Y stays within maxHeight. Text
-        ' and line entries leave Width at 0, so only their Y is checked. On overflow the page ends
+        ' An entry fits only if its Height plus its page-relative Y stays within maxHeight. Text
+        ' and line entries leave Height at 0, so only their Y is checked. On overflow the page ends
         ' and posLinha is not advanced, so the next PrintPage event retries the same entry.
-        If Pilha.Item(posLinha).Width + posHeight > maxHeight Then
+        If Pilha.Item(posLinha).Height + posHeight > maxHeight Then
             pagina += 1
             Relatorio.HasMorePages = True
             ' Page offset before adjustment. With maxHeight 1050 and pagina 2 it is 1050.
