@@ -212,6 +212,7 @@ Partial Module Module3
                 iWidth = CInt(24 - ((bmLOGO.Width / 12) / 2))
 
                 binaryString = ConvertImagetoBytes(bmLOGO, iWidth)
+                bmLOGO.Dispose()
 
                 Dim i As Byte = 0
 
@@ -240,7 +241,7 @@ Partial Module Module3
             Exit Function
         End If
 
-        Dim TCPIPclient As TcpClient
+        Dim TCPIPclient As TcpClient = Nothing
         Dim NetStr As NetworkStream
 
         Try
@@ -267,6 +268,7 @@ Partial Module Module3
                     iWidth = CInt(24 - ((bmLOGO.Width / 12) / 2))
 
                     binaryString = ConvertImagetoBytes(bmLOGO, iWidth)
+                    bmLOGO.Dispose()
 
                     Dim i As Byte = 0
 
@@ -304,6 +306,8 @@ Partial Module Module3
 
             TCPIPclient.Close()
         Catch exp As Exception
+            ' Closing the client closes its stream too.
+            If TCPIPclient IsNot Nothing Then TCPIPclient.Close()
             Imprimir_TCPIP = exp.Message
         End Try
 
@@ -526,7 +530,7 @@ Partial Module Module3
 
                     For c As Integer = 1 To byVias
                         If glImprimirComandaTCPIP Then
-                            STR = STR & Imprimir_TCPIP(mReg.Fields("MarcaModelo"), mReg.Fields("IP"), mReg.Fields("Porta"), byImpressao)
+                            STR = Imprimir_TCPIP(mReg.Fields("MarcaModelo"), mReg.Fields("IP"), mReg.Fields("Porta"), byImpressao)
 
                             If STR <> "" Then
                                 ExibeMensagem(STR & vbCrLf & "IP: " & mReg.Fields("IP") & ":" & mReg.Fields("Porta") & vbCrLf & "Marca/Modelo: " & mReg.Fields("MarcaModelo") & vbCrLf & "Setor: " & mReg.Fields("Setor"), TipoMensagemMSGBOX.OK, TipoMensagemIconeMSGBOX.Informacao)

@@ -67,12 +67,12 @@ Partial Module Module3
                     glCommander.GravarLog("Erro copiando arquivo [(" & lo!CaminhoArquivo & ") - (Produto " & lo!Codigo & " - " & lo!Nome & ")] erro (" & ex.Message & ")", True, "", "")
                 End Try
             Else
-                ' An existing thumbnail is deleted and downloaded again, so each run refreshes
-                ' every image.
-                File.Delete(lcArq & "\" & lo!Arquivo)
-
+                ' An existing thumbnail is downloaded again beside it and replaced only once the
+                ' new copy has come, so each run refreshes every image and a failure keeps the old.
                 Try
-                    My.Computer.Network.DownloadFile(lo!CaminhoArquivo, lcArq & "\" & lo!Arquivo)
+                    My.Computer.Network.DownloadFile(lo!CaminhoArquivo, lcArq & "\" & lo!Arquivo & ".tmp", "", "", False, 100000, True)
+                    File.Delete(lcArq & "\" & lo!Arquivo)
+                    File.Move(lcArq & "\" & lo!Arquivo & ".tmp", lcArq & "\" & lo!Arquivo)
                 Catch ex As Exception
                     glCommander.GravarLog("Erro copiando arquivo [(" & lo!CaminhoArquivo & ") - (Produto " & lo!Codigo & " - " & lo!Nome & ")] erro (" & ex.Message & ")", True, "", "")
                 End Try
@@ -157,6 +157,8 @@ Partial Module Module3
             .PrintPreviewControl.Zoom = 2
             .ShowDialog()
         End With
+        MostraImpressao.Dispose()
+        ImprimeImpressao.Dispose()
     End Sub
 
     Public Function MudaFonte_ESC_POS(byTexto As String, Optional enfatizado As Boolean = False, Optional duplaAltura As Boolean = False, Optional duplaLargura As Boolean = False, Optional sublinhado As Boolean = False) As String
@@ -193,7 +195,9 @@ Partial Module Module3
 
         formato.Alignment = StringAlignment.Near
         ' A monospace font keeps the ticket columns lined up in the preview.
-        ev.Graphics.DrawString(fStrDebug, New Font("Courier New", 6.8), Brushes.Black, 0, 0, formato)
+        Using lFonte As New Font("Courier New", 6.8)
+            ev.Graphics.DrawString(fStrDebug, lFonte, Brushes.Black, 0, 0, formato)
+        End Using
     End Sub
 
     Public Function ConvertImagetoBytes(ByVal BM As Drawing.Bitmap, Optional byPixelsCentralizar As Integer = 0) As Byte()
@@ -302,6 +306,7 @@ Partial Module Module3
     Private ReadOnly TimeoutObject As New ManualResetEvent(False)
     Private IsConnectionSuccessful As Boolean = False
     Private lastSocketException As Exception
+    Private fClienteIP As TcpClient
 
     Public Function ConnectIP(serverip As String, serverPort As Integer, timeoutMSec As Integer) As TcpClient
         ' TimeoutObject, IsConnectionSuccessful and lastSocketException are shared by the whole
@@ -310,23 +315,26 @@ Partial Module Module3
         lastSocketException = Nothing
 
         Dim client As New TcpClient()
+        fClienteIP = client
         client.BeginConnect(serverip, serverPort, New AsyncCallback(AddressOf CallBackMethodIP), client)
 
         If TimeoutObject.WaitOne(timeoutMSec, False) Then
             If IsConnectionSuccessful Then
                 Return client
             Else
+                client.Close()
                 Throw lastSocketException
             End If
         Else
-            ' A callback that comes after the timeout finds this client closed. Its Set is cleared
-            ' by the Reset at the start of the next call.
+            ' A callback that comes after the timeout has its Set cleared by the Reset at the start
+            ' of the next call; once that call has set fClienteIP, the callback is ignored.
             client.Close()
             Throw New TimeoutException("Impressora com problemas!")
         End If
     End Function
 
     Private Sub CallBackMethodIP(asyncResult As IAsyncResult)
+        If asyncResult.AsyncState IsNot fClienteIP Then Exit Sub
         Try
             IsConnectionSuccessful = False
             Dim client = DirectCast(asyncResult.AsyncState, TcpClient)
