@@ -22,7 +22,14 @@ Module MyExtensions
                 Dim ObjcServiceClient As New TouchTerminalVenda.CompumateServico.ServicoClient(binding, New ServiceModel.EndpointAddress(glCommander.URL & "/servico.svc"))
                 ' The service's own timeout argument is always 0 here. byTimeOut affects only the
                 ' binding.
-                byRetorno = ObjcServiceClient.OpenClient(Service.Username, Service.Password, 0, Guid.NewGuid, source, table, database, 0)
+                ' The one-off client is closed after its call, or aborted when the call fails.
+                Try
+                    byRetorno = ObjcServiceClient.OpenClient(Service.Username, Service.Password, 0, Guid.NewGuid, source, table, database, 0)
+                    ObjcServiceClient.Close()
+                Catch
+                    ObjcServiceClient.Abort()
+                    Throw
+                End Try
             Else
                 byRetorno = Service.glServico.OpenClient(Service.Username, Service.Password, 0, Guid.NewGuid, source, table, database, 0)
             End If
