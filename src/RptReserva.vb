@@ -99,6 +99,7 @@ Public Class RptReserva
         glSQL1 += "Order by Ambiente, Cliente, Mesa, Capacidade "
 
         Try
+            xRS.OpenService(glSQL1, "ComandaReserva", "GERAL", False, True, 0)
         Catch ex As Exception
             glCommander.GravarLog("Erro executando ExSql Comando (" & glSQL1 & ") erro (" & ex.Message & ")", True, "", "")
 
@@ -890,6 +891,14 @@ Public Class RptReserva
                     End If
 
                 Next
+
+                ' Draws the words still pending from this line before the next line starts.
+                If xLinha <> "" Then
+                    cb.SetColorFill(If(byForeColor, BaseColor.BLACK))
+                    PDFTexto(byPosicaoX, byPosicaoY, byFonte, byTamanho, byAlinhamento, byTipo, xLinha, 0, byForeColor)
+                    byPosicaoY -= byEspacamentoEntreLinhas
+                    xLinha = ""
+                End If
 
             End If
 
