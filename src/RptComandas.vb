@@ -671,7 +671,7 @@ Public Class RptComandas
         If byPontilhado Then
             mCB.SetLineDash(byUnitsOnDash, 1)
         End If
-        If byPontilhado Then mCB.SetLineDash(1, 1)
+        If byPontilhado Then mCB.SetLineDash(byUnitsOnDash, 1)
         mCB.Stroke()
         ' Resets to a solid line so later strokes on the same content are not dashed.
         If byPontilhado Then mCB.SetLineDash(0)
@@ -815,6 +815,13 @@ Public Class RptComandas
 						End If
 					End If
 				Next
+				' Prints what is left of this wrapped line before the next line starts.
+				If mLinha <> "" Then
+					mCB.SetColorFill(If(byForeColor, BaseColor.BLACK))
+					Call PDFTexto(byPosicaoX, byPosicaoY, byFonte, byTamanho, byAlinhamento, byTipo, mLinha, 0, byForeColor)
+					byPosicaoY -= byEspacamentoEntreLinhas
+					mLinha = ""
+				End If
 			End If
 		Next
 
