@@ -189,7 +189,7 @@ Public Class ReservaInfo
 
     ''' <summary>Deletes the booking: its rows free the tables again.</summary>
     Private Sub ExcluirReserva()
-        Service.ExclusaoService("ComandaReserva", Replace(WhereReserva(), "'", "''"))
+        Service.ExclusaoService("ComandaReserva", WhereReserva())
     End Sub
 
     Public Sub CarregaOpcoes()
