@@ -8,7 +8,7 @@ Partial Public Class ComandaMesa
     Private fNumero As Double
     Private fMesa As Integer
     ''' <summary>
-    ''' Set to False only when a table change is refused, and reset after each OK.
+    ''' Set to False only when a table change is refused, and reset at the start and end of each OK.
     ''' </summary>
     Private fConfirma As Boolean = True
     Private fFoco As Byte
@@ -358,6 +358,7 @@ Partial Public Class ComandaMesa
 
         Dim rsComista As New Recordset
         Dim ok As Boolean = True
+        fConfirma = True
         fMesa = glCommander.ValNull(txtMesa.Text, "**")
         fNumero = glCommander.ValNull(txtNumero.Text, "**")
 
