@@ -202,7 +202,8 @@ Public Class ComandaItens
                     End If
                     GravaHistoricoCancelamento_ExcluirItem_ExcluiItemObservacao(sender.DataContext.Item("Controle"))
                 End If
-                CarregaDados()
+                ' The list reloads in the order its sort buttons show.
+                CarregaDados(If(fStatusOrdenarItem <> 0, "Comanda.Controle" & If(fStatusOrdenarItem = -1, " desc", ""), "P.Nome" & If(fStatusOrdenarNome = -1, " desc", "")))
             End If
         End If
 
