@@ -339,12 +339,15 @@ Partial Public Class ItensAdicionaisSabores
             ltblCategoriaItem.OpenService(glSQL2.Replace("and TouchObservacao.Acao = 0", "").Replace("and TouchObservacao.Acao = 1", "").Replace("WHERE ", "WHERE TouchObservacao.Tipo IN (0, 2) AND ").Replace("WHERE", lAdicional), "Comanda", "GERAL", False, True, 0)
             If ltblCategoriaItem.EOF = False Then
                 While ltblCategoriaItem.EOF = False
-                    ' Only rows already recorded for this comanda line add their Qtde.
+                    ' Only rows already recorded for this comanda line add their Qtde, add
+                    ' options to the add count and remove options to the remove count.
                     ' Example: two chosen extras with Qtde 1 each give a count of 2, which
                     ' GravaItemAdicional compares with glMaxAdicionarObsAUX.
                     If ltblCategoriaItem.fields("TemAdicional") = 1 Then
-                        If ltblCategoriaItem.fields("Qtde") > 0 Then
+                        If ltblCategoriaItem.fields("Qtde") > 0 And ltblCategoriaItem.fields("Acao") = 0 Then
                             fQtdeMaxAdicionarObs += ltblCategoriaItem.fields("Qtde")
+                        ElseIf ltblCategoriaItem.fields("Qtde") > 0 Then
+                            fQtdeMaxRemoverObs += ltblCategoriaItem.fields("Qtde")
                         End If
                     End If
                     ltblCategoriaItem.MoveNext()
@@ -386,8 +389,6 @@ Partial Public Class ItensAdicionaisSabores
 
         fSqlCalcularTotal = glSQL2
         ltblAuxiliar.OpenService(glSQL2, "Comanda", "GERAL", False, True, 0)
-        fQtdeMaxAdicionarObs = 0
-        fQtdeMaxRemoverObs = 0
         fQtdeAdicionalII = 0
 
         If ltblAuxiliar.EOF = False Then
@@ -454,8 +455,6 @@ Partial Public Class ItensAdicionaisSabores
 
         fSqlCalcularTotal = glSQL2
         ltblAuxiliar.OpenService(glSQL2, "Comanda", "GERAL", False, True, 0)
-        fQtdeMaxAdicionarObs = 0
-        fQtdeMaxRemoverObs = 0
         fQtdeSabores = 0
         If ltblAuxiliar.EOF = False Then
             ltblAuxiliar.MoveFirst()
@@ -663,12 +662,12 @@ Partial Public Class ItensAdicionaisSabores
         ' Acao 0 options are checked against the add limit and the others against the remove
         ' limit. A limit of 0 or less means no cap.
         If byObjeto.datacontext("Acao") = 0 Then
-            If Convert.ToDouble(dcm) > glMaxAdicionarObsAUX And glMaxAdicionarObsAUX > 0 Then
+            If Convert.ToDouble(dcm) > Val(glMaxAdicionarObsAUX) And Val(glMaxAdicionarObsAUX) > 0 Then
                 ExibeMensagem("Adicionais do item:" & vbNewLine & vbNewLine & "Permitido Adicionar no Máximo " & glMaxAdicionarObsAUX, DialogTypes.TipoMensagemMSGBOX.OK, DialogTypes.TipoMensagemIconeMSGBOX.Informacao)
                 Return False
             End If
         Else
-            If Convert.ToDouble(dcm) > glMaxRemoverObsAUX And glMaxRemoverObsAUX > 0 Then
+            If Convert.ToDouble(dcm) > Val(glMaxRemoverObsAUX) And Val(glMaxRemoverObsAUX) > 0 Then
                 ExibeMensagem("Adicionais do item" & vbNewLine & vbNewLine & "Permitido Remover no Máximo " & glMaxRemoverObsAUX, DialogTypes.TipoMensagemMSGBOX.OK, DialogTypes.TipoMensagemIconeMSGBOX.Informacao)
                 Return False
             End If
@@ -945,8 +944,8 @@ Err_Handler:
                 ExibeMensagem("Selecione uma categoria!", DialogTypes.TipoMensagemMSGBOX.OK, DialogTypes.TipoMensagemIconeMSGBOX.Informacao)
             Else
                 ' Each load reads fCategoria inside MontaSelectCarregaAdicionais, so it is
-                ' switched to that tab's category first. Afterwards it holds the last category
-                ' assigned.
+                ' switched to that tab's category first. Afterwards it is set back to the
+                ' visible tab's category.
                 If fCategoriaSabor <> 0 Then
                     fCategoria = fCategoriaSabor
                     MarcaCategoria()
@@ -971,6 +970,7 @@ Err_Handler:
                 End If
                 CarregaAdicionaisII(False)
             End If
+            RetornaTipoTouchObservacao()
         Else
             ExibeMensagem("Selecione uma categoria!", DialogTypes.TipoMensagemMSGBOX.OK, DialogTypes.TipoMensagemIconeMSGBOX.Informacao)
         End If
