@@ -679,6 +679,7 @@ Trata_Erro:
         glSQL1 += "From Comanda "
         glSQL1 += "Left Join ComandaTeleEntrega on ComandaTeleEntrega.ComandaTeleEntrega = Comanda.Comanda "
         glSQL1 += "Left Join ComandaVemBuscar on ComandaVemBuscar.ComandaVemBuscar = Comanda.Comanda "
+        glSQL1 += "Where Comanda.Encerrada = 0 "
         glSQL1 += "Order by OrdemMesa, ComandaMesa "
 
         OpenService(Rst, glSQL1, "Comanda", "GERAL", False, True, 0)
