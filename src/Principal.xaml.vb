@@ -271,7 +271,7 @@ Partial Public Class PrincipalWindow
         fQuery = fQuery & "'' as Disponivel, "
         ' A product linked in ComandaCombo is priced as the sum of quantity times price of its
         ' combo rows. Any other product uses the list price.
-        fQuery = fQuery & "case Isnull(ProdutoVinculado, 0) when 0 then TLP.Preco else Sum(ComandaCombo.Quantidade * ComandaCombo.Preco) end as EXPrecoVenda, "
+        fQuery = fQuery & "case Isnull(ProdutoVinculado, 0) when 0 then TLP.Preco else (Select Sum(CC.Quantidade * CC.Preco) From ComandaCombo CC Where CC.ProdutoVinculado = Produto.Codigo) end as EXPrecoVenda, "
 
         ' Item prices are collapsed in the list when glUF is "SC".
         If glUF <> "SC" Then
