@@ -118,6 +118,7 @@ Partial Public Class PrincipalWindow
                 End If
 
                 If byObjeto.datacontext("ProibidoMenor") <> 0 And glMenorIdade Then
+                    pbValorProdutoBalanca = 0
                     MSGToast(myToast, "Produto PROIBIDO para Menores!", Toast.Toast.ToastDuration.Normal, 36, 650, New System.Windows.Thickness(0, 0, 0, 10), 0)
                     Exit Sub
                 End If
@@ -282,10 +283,15 @@ Partial Public Class PrincipalWindow
                 Else
                     Item.OpenService("Select * from produto where codigo = " & lProduto, "Produto", "GERAL", False, True, 0)
                     If Not Item.EOF Then
-                        ' The unit price is kept to 3 decimals. If the product is not found it
-                        ' stays 0.
+                        ' The unit price is kept to 3 decimals. A code that finds no product
+                        ' is refused.
                         dValorUnitario = Format(Item.Fields("ExPrecoVenda"), "0.000")
                         ExPrecoVenda = dValorUnitario
+                    Else
+                        MSGToast(myToast, "Código de barras inválido!", Toast.Toast.ToastDuration.Normal, 36, 550, New System.Windows.Thickness(0, 0, 0, 10), 0)
+                        txtProdutoBarra.Text = ""
+                        txtProdutoBarra.Focus()
+                        Exit Sub
                     End If
                 End If
                 If Not ArredondaTruncate Then
