@@ -4,7 +4,7 @@ Imports System.Windows.Input
 
 ''' <summary>
 ''' Dialog for keying in a value greater than zero. It leaves the result in pbValorProdutoBalanca
-''' and sets -1 when Cancel is pressed.
+''' and sets -1 when Cancel or Escape is pressed.
 ''' </summary>
 Public Class ProdutoBalanca
 
@@ -300,6 +300,7 @@ Public Class ProdutoBalanca
 
     Private Sub ProdutoBalanca_PreviewKeyDown(sender As Object, e As KeyEventArgs) Handles Me.PreviewKeyDown
         If e.Key = Key.Escape Then
+            pbValorProdutoBalanca = -1
             Close()
         End If
 

@@ -168,7 +168,7 @@ Public Class ProdutoBalancaBaixa
     Private Sub TxtNumero_KeyDown(sender As Object, e As KeyEventArgs) Handles txtNumero.KeyDown
         If e.Key = System.Windows.Input.Key.Enter Then
             If txtNumero.Text <> "" Then
-                txtNumero.Text = Convert.ToDouble(txtNumero.Text).ToString()
+                If IsNumeric(txtNumero.Text) Then txtNumero.Text = Convert.ToDouble(txtNumero.Text).ToString()
                 txtNumeroOutLine.Text = txtNumero.Text
                 ClicOK()
             End If

@@ -125,9 +125,11 @@ Public Class ProdutoBalancaPeso
     Private Sub TxtNumero_KeyDown(sender As Object, e As KeyEventArgs) Handles txtNumero.KeyDown
         If e.Key = Key.Enter Then
             If Not (txtNumero.Text = "") Then
-                ' Round-tripping through Double normalises the text, so "007" becomes "7". The
-                ' text is non-empty here, but non-numeric text would throw.
-                txtNumero.Text = Convert.ToDouble(txtNumero.Text).ToString
+                ' Round-tripping through Double normalises the text, so "007" becomes "7".
+                ' Non-numeric text, such as a lone ",", is left for ClicOK to refuse.
+                If IsNumeric(txtNumero.Text) Then
+                    txtNumero.Text = Convert.ToDouble(txtNumero.Text).ToString
+                End If
                 txtNumeroOutLine.Text = txtNumero.Text
                 ClicOK()
             End If
