@@ -136,14 +136,14 @@ Err_Handler:
 
         BuscaCarregaHorasTurno()
 
-        ' Shows the shift start on a 12-hour clock. For example, "18:30" shows as 06:30 PM and
-        ' "09:15" shows as 09:15 AM.
+        ' Shows the shift start on a 12-hour clock. For example, "18:30" shows as 06:30 PM, "12:30"
+        ' as 12:30 PM and "09:15" as 09:15 AM.
         Dim lHour As Integer = Strings.Left(fHoraIni, 2)
         txtMinuto.Text = Format(CInt(Right(fHoraIni, 2)), "00")
 
 
-        If lHour > 12 Then
-            txtHora.Text = Format(lHour - 12, "00")
+        If lHour >= 12 Then
+            txtHora.Text = Format(If(lHour > 12, lHour - 12, lHour), "00")
             txtFormatoHora.Text = "PM"
         Else
             txtHora.Text = Format(lHour, "00")
@@ -267,10 +267,10 @@ Err_Handler:
 
                                 ' In a shift that crosses midnight, a time before the start hour
                                 ' but within the end hour and minute belongs to the next day. With
-                                ' a 20:00 to 02:00 shift, 01:30 moves to the next day and 21:00
+                                ' a 20:00 to 02:00 shift, 01:45 moves to the next day and 21:00
                                 ' does not.
                                 If lDataIniTemp.Day <> lDataFimTemp.Day Then
-                                    If lHora < lDataIniTemp.Hour And lHora <= lDataFimTemp.Hour And CInt(txtMinuto.Text) <= lDataFimTemp.Minute Then
+                                    If lHora < lDataIniTemp.Hour And (lHora < lDataFimTemp.Hour Or (lHora = lDataFimTemp.Hour And CInt(txtMinuto.Text) <= lDataFimTemp.Minute)) Then
                                         lData = lData.AddDays(1)
                                     End If
                                 End If
@@ -356,7 +356,7 @@ Err_Handler:
         lDataHoraComparacao = Convert.ToDateTime(lDataHoraComparacao.Year & "-" & Format(lDataHoraComparacao.Month, "00") & "-" & Format(lDataHoraComparacao.Day, "00") & " " & fHora & ":" & txtMinuto.Text)
 
         If fDataIniCNV.Day <> fDataFimCNV.Day Then
-            If fHora < fDataIniCNV.Hour And fHora <= fDataFimCNV.Hour And CInt(txtMinuto.Text) <= fDataFimCNV.Minute Then
+            If fHora < fDataIniCNV.Hour And (fHora < fDataFimCNV.Hour Or (fHora = fDataFimCNV.Hour And CInt(txtMinuto.Text) <= fDataFimCNV.Minute)) Then
                 lDataHoraComparacao = lDataHoraComparacao.AddDays(1)
             End If
         End If
