@@ -330,7 +330,7 @@ Public Class DeliveryOrderWindow
                     For Each Item In ListBoxAdicionais.Items
                         If TblTeleEntregaOpcoesAlt.Fields("Nome") = Item("Nome") Then
                             Item("Selecionado") = 1
-                            Item("Qtde") = lQtdeAdic(lRowNum)
+                            If lRowNum <= UBound(lQtdeAdic) AndAlso lQtdeAdic(lRowNum) <> "" Then Item("Qtde") = lQtdeAdic(lRowNum)
                         End If
                         l = l + 1
                     Next
@@ -417,9 +417,10 @@ Public Class DeliveryOrderWindow
         Dim rCondPGT As New Recordset
         Dim rTitulo As New Recordset
         Dim lSQL As String = "select top 1 ComandaTeleEntrega.*, Comanda.Vendedor from ComandaTeleEntrega Inner Join Comanda on Comanda.Comanda = ComandaTeleEntrega.ComandaTeleEntrega where ComandaTeleEntrega = " & pbComandaTeleEntrega
+        If pbComandaVemBuscar > 0 Then lSQL = "select top 1 ComandaVemBuscar.*, ComandaVemBuscar.ComandaVemBuscar as ComandaTeleEntrega, Comanda.Vendedor from ComandaVemBuscar Inner Join Comanda on Comanda.Comanda = ComandaVemBuscar.ComandaVemBuscar where ComandaVemBuscar = " & ValorSQL(pbComandaVemBuscar, Recordset.TP.Numerico)
         rET.OpenService(lSQL, "ComandaTeleEntrega", "GERAL", False, True, 0)
         If rET.EOF Then Exit Sub
-        Service.ExclusaoService("Titulo", String.Format("WHERE ControleNota = {0}", rET.Fields("Controle")), "CRP0001")
+        Service.ExclusaoService("Titulo", String.Format("WHERE ControleNota = {0} AND Titulo = {1}", rET.Fields("Controle"), ValorSQL(rET.Fields("ComandaTeleEntrega"), Recordset.TP.Numerico)), "CRP0001")
         rTitulo.Clear()
         rCondPGT.OpenService("Select tipocontas from condicoespgto where Codigo = " & fCondPGTO.Value, "ComandaTeleEntrega", "GERAL", False, True, 0)
         If rCondPGT.EOF Then Exit Sub
@@ -592,6 +593,7 @@ L0:
     End Sub
     Private Sub TxtQtdeAdicional_GotFocus(sender As Object, e As RoutedEventArgs)
         fTxt = sender
+        fPositionAdicional = sender.datacontext("RowNumber")
         AbrirTecladoVirtual()
     End Sub
     Private Sub TxtQtdeAdicional_LostFocus(sender As Object, e As RoutedEventArgs)
