@@ -705,10 +705,10 @@ L0:
                     Dim TmrTrocaCor As DataRowView = ListBoxComandaItens.Items.GetItemAt(i)
 
                     ' ContainerFromItem returns Nothing for items whose container has not been
-                    ' generated.
+                    ' generated; such an item is not highlighted.
                     Dim ctnr As ListBoxItem = CType(ListBoxComandaItens.ItemContainerGenerator.ContainerFromItem(TmrTrocaCor), ListBoxItem)
 
-                    SearchVisualTree(ctnr, "bckBtnItemComanda")
+                    If ctnr IsNot Nothing Then SearchVisualTree(ctnr, "bckBtnItemComanda")
 
                     PrdSaborIncompleto = True
                     ProdutoSabor = row("Produto")
