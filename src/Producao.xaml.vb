@@ -97,7 +97,7 @@ Public Class ProductionWindow
         glSQL1 = "select TouchSetorProducao.Codigo as Setor, SUBSTRING(Produto.Nome, 1, 80) as Itens, " &
             "Comanda.Controle, Comanda.Comanda, Comanda.Mesa, Comanda.Produto, " &
             "Convert(float, Quantidade) - Convert(float, QuantidadePaga) as Quantidade, " &
-            "Comanda.ValorUnitario, Comanda.Status, Comanda.Encerrada, Comanda.Data, " &
+            "Comanda.ValorUnitario, Comanda.Status, Comanda.Encerrada, Comanda.Data, Comanda.SequencialDia, " &
             "case DATEDIFF(MINUTE, Comanda.Data, GETDATE()) when 0 then '' else CONVERT(nvarchar(20), DATEDIFF(MINUTE, Comanda.Data, GETDATE())) + ' min' end as Tempo, " &
             "case isnull(Comanda.Observacao,'') when '' then '' else Comanda.Observacao end as Observacao "
 
@@ -160,7 +160,7 @@ Public Class ProductionWindow
         ' Every non-aggregated column in the select, including the full Tempo expression, must be
         ' repeated here. A new selected column needs a matching entry.
         glSQL1 &= "group by Produto.Nome, Comanda.Controle, Comanda.Comanda, Comanda.Mesa, " &
-            "Comanda.Produto, Comanda.Quantidade, Comanda.QuantidadePaga, Comanda.ValorUnitario, Comanda.Status, Comanda.Encerrada, Comanda.Data, " &
+            "Comanda.Produto, Comanda.Quantidade, Comanda.QuantidadePaga, Comanda.ValorUnitario, Comanda.Status, Comanda.Encerrada, Comanda.Data, Comanda.SequencialDia, " &
             "case DATEDIFF(MINUTE, Comanda.Data, GETDATE()) when 0 then '' else CONVERT(nvarchar(20), DATEDIFF(MINUTE, Comanda.Data, GETDATE())) + ' min' end, " &
             "Comanda.Observacao, TouchSetorProducao.Codigo, BalancaTipo "
 
@@ -170,9 +170,10 @@ Public Class ProductionWindow
         OpenService(lRecordSet, glSQL1, "Comanda", "GERAL", False, True, 0)
 
         ' When the filtered table has nothing left, the filter is dropped so the next load lists
-        ' all tables again.
+        ' all tables again, and the next sort tap filters again.
         If lRecordSet.EOF Then
             fMesa = ""
+            fOrdemPadrao = True
         End If
 
         ListBoxItensProducao.ItemsSource = lRecordSet.DataTable.DefaultView
