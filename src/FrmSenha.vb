@@ -11,7 +11,7 @@ Public Class FrmSenha
     Private fOSK As Boolean
 
     Private fUtilizarTecladoVirtual As Boolean
-    Declare Function SetForegroundWindow Lib "user32.dll" (ByVal hwnd As Long) As Long
+    Declare Function SetForegroundWindow Lib "user32.dll" (ByVal hwnd As IntPtr) As Boolean
 
     Public Function LogPedirSenha(byOperacao As String, byCaption As String, _
             Optional byCupom As Long = 0, Optional byECF As Long = 0, _
@@ -131,6 +131,7 @@ L0:
                 lbOperador = lbOperador + Mid(txtOperador.Text, lnI + lnI - 1, 1)
                 lbSenha = lbSenha + Mid(txtOperador.Text, lnI + lnI, 1)
             Next
+            If Not IsNumeric(lbSenha) Then Exit Sub
             txtOperador.Text = CInt(lbSenha)
             If IsNumeric(lbOperador) Then
                 txtSenha.Text = CDbl(lbOperador)
@@ -197,7 +198,7 @@ L0:
             End If
         End If
 
-        LogPedirSenha(byOperacao, pbCaption)
+        LogPedirSenha(byOperacao, pbCaption, byOperador:=byOperador)
 
         LogValidarOperacao = True
 

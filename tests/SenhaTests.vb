@@ -1,3 +1,4 @@
+Imports System.Reflection
 Imports System.Windows.Forms
 
 ''' <summary>
@@ -71,7 +72,7 @@ Public Class SenhaTests
 
     Private Function LogsGravados() As Recordset
         Dim lRs As New Recordset
-        lRs.OpenService("SELECT Obs FROM LogDranolix", "LogDranolix", "GERAL", False, False)
+        lRs.OpenService("SELECT Obs, OperadorAlt FROM LogDranolix", "LogDranolix", "GERAL", False, False)
         Return lRs
     End Function
 
@@ -87,6 +88,25 @@ Public Class SenhaTests
         Dim lLog As Recordset = LogsGravados()
         Assert.That(lLog.RecordCount, [Is].EqualTo(1))
         Assert.That(lLog.Fields("Obs"), [Is].EqualTo("Cancelamento da comanda 77"))
+        ' The entry names the supervisor who authorised it.
+        Assert.That(lLog.Fields("OperadorAlt"), [Is].EqualTo(5))
+    End Sub
+
+    <Test>
+    Public Sub CrachaDe12CaracteresSoSeSeparaComDigitos()
+        Dim lSaida As MethodInfo = GetType(FrmSenha).GetMethod("TxtOperador_LostFocus", BindingFlags.NonPublic Or BindingFlags.Instance)
+
+        ' The badge: password digits at odd positions, operator digits at even ones.
+        fSenha.txtOperador.Text = "000000102035"
+        fSenha.txtSenha.Text = ""
+        lSaida.Invoke(fSenha, {fSenha.txtOperador, EventArgs.Empty})
+        Assert.That(fSenha.txtOperador.Text, [Is].EqualTo("5"))
+        Assert.That(fSenha.txtSenha.Text, [Is].EqualTo("123"))
+
+        ' Not a badge: the entry stays as typed.
+        fSenha.txtOperador.Text = "1a2b3c4d5e6f"
+        lSaida.Invoke(fSenha, {fSenha.txtOperador, EventArgs.Empty})
+        Assert.That(fSenha.txtOperador.Text, [Is].EqualTo("1a2b3c4d5e6f"))
     End Sub
 
     <Test>
