@@ -5,10 +5,10 @@ Public Class FrmStatusEntrega
     Private fTipoComanda As TipoComanda
     Private fComanda As New Comanda
     ''' <summary>
-    ''' WhatsApp reads the message from the URL query string, so line breaks have to be sent
-    ''' percent-encoded as %0A.
+    ''' WhatsApp reads the message from the URL query string, so the message is percent-encoded
+    ''' whole when it is built (a line break goes as %0A, an ampersand in a name as %26).
     ''' </summary>
-    Private fQuebrarLinhaWhatsApp As String = "%0A"
+    Private fQuebrarLinhaWhatsApp As String = vbLf
 
     Public Sub New(byComanda As Double, byTipoComanda As TipoComanda)
 
@@ -370,7 +370,7 @@ Public Class FrmStatusEntrega
             End If
         End If
 
-        Return lsMensagem
+        Return Uri.EscapeDataString(lsMensagem)
 
     End Function
     Private Function GerarItensMensagemWhatsApp() As String

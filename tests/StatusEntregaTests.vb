@@ -43,7 +43,7 @@ Public Class StatusEntregaTests
             lComanda.GetSetControle = fControle
             lComanda.GetSetTipoEntrega = TipoEntrega.Entrega
             lComanda.GetSetOrigemComanda = OrigemComanda.Touch
-            lComanda.GetSetNome = "Ana"
+            lComanda.GetSetNome = "Ana & Rui"
             lComanda.GetSetTelefone = "(51) 99999-0000"
             lComanda.GetSetEndereco = "Rua A, 10 - Centro"
             lComanda.GetSetValorTeleEntrega = 7
@@ -55,10 +55,13 @@ Public Class StatusEntregaTests
             Assert.That(Le("SELECT StatusPedido FROM ComandaTeleEntrega WHERE ComandaTeleEntrega = 701"), [Is].EqualTo(20))
 
             Chama(lForm, "BuscaComandaItem")
-            Dim lMensagem As String = Chama(lForm, "GerarMensagemWhatsApp")
-            Assert.That(lMensagem, [Does].StartWith("Olá, Ana!%0A%0AGostaríamos de informar que seu pedido [700] *acabou de sair para a entrega!*%0A%0A"))
-            Assert.That(lMensagem, [Does].Contain(" • 2 x PIZZA (R$ 30,00 cada)%0A     *Adicionais: %0A          BORDA (R$ 5,00)%0A"))
-            Assert.That(lMensagem, [Does].Contain(" • 1 x REFRI (R$ 6,00)%0A"))
+            ' The message goes into the URL's query encoded whole: an ampersand would end it.
+            Dim lEnviada As String = Chama(lForm, "GerarMensagemWhatsApp")
+            Assert.That(lEnviada, [Does].Not.Contain("&").And.Not.Contain(" ").And.Contain("Ana%20%26%20Rui"))
+            Dim lMensagem As String = Uri.UnescapeDataString(lEnviada)
+            Assert.That(lMensagem, [Does].StartWith("Olá, Ana & Rui!" & vbLf & vbLf & "Gostaríamos de informar que seu pedido [700] *acabou de sair para a entrega!*" & vbLf & vbLf))
+            Assert.That(lMensagem, [Does].Contain(" • 2 x PIZZA (R$ 30,00 cada)" & vbLf & "     *Adicionais: " & vbLf & "          BORDA (R$ 5,00)" & vbLf))
+            Assert.That(lMensagem, [Does].Contain(" • 1 x REFRI (R$ 6,00)" & vbLf))
             Assert.That(lMensagem, [Does].Contain("*Forma de Pgto: PIX*"))
             ' Products: 2 x 30,00 + 2 x 5,00 + 6,00; then the delivery fee.
             Assert.That(lMensagem, [Does].Contain("*Total produtos: R$ 76,00*"))
@@ -68,7 +71,7 @@ Public Class StatusEntregaTests
 
             ' With free delivery the fee is not added.
             lComanda.GetSetFreteGratis = True
-            lMensagem = Chama(lForm, "GerarMensagemWhatsApp")
+            lMensagem = Uri.UnescapeDataString(Chama(lForm, "GerarMensagemWhatsApp"))
             Assert.That(lMensagem, [Does].Contain("*Tele entrega: R$ 0,00 (GRÁTIS)*").And.Contain("*TOTAL: R$ 76,00*"))
 
             ' A delivered order gets no message, so WhatsApp is not opened.
