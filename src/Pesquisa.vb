@@ -192,7 +192,7 @@ Public Class Pesquisa
                 If glUtilizarTabelaListaPrecoProcessada Then
                     mFrom = Replace(UCase(mFrom), "FUNCTIONTABELALISTAPRECO", "dbo.ComandaListaPreco on ComandaListaPreco.Operador = " & glUsuario & " and ComandaListaPreco.Lista = " & glListaPreco & " and ComandaListaPreco.Produto = Produto.Codigo and ComandaListaPreco.Un = Produto.Unidade ", 1)
                 Else
-                    mFrom = Replace(UCase(mFrom), "FUNCTIONTABELALISTAPRECO", "dbo.TabelaListaPreco(" & byP2 & ", '" & Format(byP3, "mm/dd/yyyy") & "',0,0)", 1)
+                    mFrom = Replace(UCase(mFrom), "FUNCTIONTABELALISTAPRECO", "dbo.TabelaListaPreco(" & byP2 & ", '" & Format(CDate(byP3), "MM/dd/yyyy") & "',0,0)", 1)
                 End If
             End If
 
@@ -226,6 +226,7 @@ Public Class Pesquisa
 
             frmPesquisaClasse.CarregaGrid()
             frmPesquisaClasse.ShowDialog()
+            frmPesquisaClasse.Dispose()
             If glCodigo = "" Then Exit Function
 
             MontaListaSQL = True

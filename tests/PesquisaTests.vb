@@ -107,4 +107,24 @@ Public Class PesquisaTests
         lTimerMensagem.Dispose()
         Assert.That(lMensagem, [Is].True)
     End Sub
+
+    <Test>
+    Public Sub ListaDePrecoLevaADataDoParametro()
+        Grava("ListaPesquisa", False, "Codigo", 2, "NomeLista", "preco", "Titulo", "Preços", "[From]", "Produto inner join FunctionTabelaListaPreco TLP on TLP.Produto = Produto.Codigo", "PesquisarPor", "Nome")
+        Grava("ListaPesquisaItem", False, "CodigoLista", 2, "Ordem", 1, "Numero", 0, "Descricao", "Nome", "Tamanho", 300, "Campo", "Nome")
+        glUtilizarTabelaListaPrecoProcessada = False
+        Dim lPesquisa As New Pesquisa
+
+        ' The stand-in cannot run the price function: its message box, then the list, are closed.
+        Dim lTimer As New Timer With {.Interval = 200}
+        AddHandler lTimer.Tick, Sub()
+                                    For Each lForm As Form In System.Windows.Forms.Application.OpenForms.Cast(Of Form).ToList
+                                        lForm.Close()
+                                    Next
+                                End Sub
+        lTimer.Start()
+        Assert.That(lPesquisa.MontaListaSQL("preco", "", "", "1", "2025-03-15"), [Is].False)
+        lTimer.Dispose()
+        Assert.That(lPesquisa.mSelect, [Does].Contain("dbo.TabelaListaPreco(1, '03/15/2025',0,0) TLP"))
+    End Sub
 End Class
