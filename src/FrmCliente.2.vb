@@ -47,6 +47,7 @@ Partial Public Class FrmCliente
     End Sub
 
     Private Sub FrmCliente_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
+        If BackgroundImage IsNot Nothing Then BackgroundImage.Dispose()
         Dispose()
     End Sub
 
@@ -515,9 +516,9 @@ L0:
 
             Dim vbRs As New Recordset
 
-            ' With SQL Server's default null handling, a NULL in any column makes the whole
-            ' Endereco text NULL.
-            vbRs.OpenService("select Codigo, Nome, Endereco + ' ' + NumeroEndereco + ', ' + EnderecoComplemento + ' - ' + Bairro + ' ' + CEP + ', ' + UF as Endereco " & _
+            ' Each column goes in through ISNULL: with SQL Server's default null handling a NULL
+            ' in any column would make the whole Endereco text NULL.
+            vbRs.OpenService("select Codigo, Nome, ISNULL(Endereco, '') + ' ' + ISNULL(NumeroEndereco, '') + ', ' + ISNULL(EnderecoComplemento, '') + ' - ' + ISNULL(Bairro, '') + ' ' + ISNULL(CEP, '') + ', ' + ISNULL(UF, '') as Endereco " & _
                                 "from Endereco where forcli = " & byCliente, "Endereco", "GERAL", False, True, 0)
 
             Do While Not vbRs.EOF
