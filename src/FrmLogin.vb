@@ -6,8 +6,9 @@ Public Class FrmLogin
     Private fSistemaAtivo As Boolean = False
     Private fOSK As Boolean
     Private fUtilizarTecladoVirtual As Boolean
+    Private fLoginOcultoFeito As Boolean
 
-    Public Declare Function SetForegroundWindow Lib "user32.dll" (ByVal hwnd As Long) As Long
+    Public Declare Function SetForegroundWindow Lib "user32.dll" (ByVal hwnd As IntPtr) As Boolean
 
     Private Sub CmdFechar_Click(sender As Object, e As EventArgs) Handles cmdFechar.Click
         Encerrar()
@@ -27,7 +28,11 @@ Public Class FrmLogin
         glOperadorOculto = GetSetting(Process.GetCurrentProcess.ProcessName, "Configurações", "TouchTerminalVendaOperadorOculto", 0)
         If glOperadorOculto > 0 Then
             txtOperador.Text = glOperadorOculto
-            Login()
+            ' Once only: each message box of a failed login activates the form again.
+            If Not fLoginOcultoFeito Then
+                fLoginOcultoFeito = True
+                Login()
+            End If
         Else
             fUtilizarTecladoVirtual = glTouchTerminalUtilizarTecladoVirtual
         End If
@@ -281,6 +286,7 @@ RetryOSK2:
             minhaVar2 = minhaVar2 + Mid(txtOperador.Text, i * 2, 1)
         Next i
 
+        If Not IsNumeric(minhaVar2) Then Exit Sub
         txtOperador.Text = CInt(minhaVar2)
 
         If IsNumeric(minhaVar1) Then
