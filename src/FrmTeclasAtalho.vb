@@ -45,7 +45,7 @@ Public Class FrmTeclasAtalho
 
     Private Sub TvMenu_KeyDown(sender As Object, e As KeyEventArgs) Handles tvMenu.KeyDown
         If e.KeyCode = Keys.Return Then
-            Call ProcessaEvento(Me.tvMenu.SelectedNode.Name)
+            If Me.tvMenu.SelectedNode IsNot Nothing Then Call ProcessaEvento(Me.tvMenu.SelectedNode.Name)
         Else
             ' Other keys arrive as numeric text, e.g. Keys.F2 becomes "113", matched by the
             ' numeric Case values.

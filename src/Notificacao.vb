@@ -2,7 +2,7 @@ Imports System.Windows.Forms
 
 Public Class Notificacao
     Public Sub AbrirTouchAtravesDeNotificationIcon()
-        On Error Resume Next
+        On Error GoTo Err_Renamed
 
         If VerificaAplicativoAberto("TouchTerminalVenda") Then
             AppActivate(Process.GetProcessesByName("TouchTerminalVenda")(0).Id)
