@@ -181,7 +181,7 @@ Public Class FrmStatusEntrega
         Do While Not loRs.EOF
 
             loAdicionalItens.Add(New ComandaItemAdicional With {
-                .GetSetAdicional = loRs.Fields("Nome").ToString.Replace("+", "%2b"),
+                .GetSetAdicional = loRs.Fields("Nome").ToString,
                 .GetSetQuantidade = loRs.Fields("Qtde"),
                 .GetSetValor = loRs.Fields("ValorSomSub"),
                 .GetSetIsSabor = loRs.Fields("IsSabor")

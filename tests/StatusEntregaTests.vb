@@ -18,7 +18,7 @@ Public Class StatusEntregaTests
 
         Grava("Produto", False, "Codigo", 10, "Nome", "PIZZA")
         Grava("Produto", False, "Codigo", 11, "Nome", "REFRI")
-        Grava("TouchObservacao", False, "Codigo", 1, "Nome", "BORDA")
+        Grava("TouchObservacao", False, "Codigo", 1, "Nome", "BORDA+CHEDDAR")
         Dim lItem As Long = Grava("Comanda", True, "Comanda", 700, "Produto", 10, "Quantidade", 2, "ValorUnitario", 30)
         Grava("ComandaItemObservacao", True, "ControleComanda", lItem, "ObservacaoCodigo", 1, "ValorSomSub", 5, "Qtde", 1, "Tipo", 0)
         Grava("Comanda", True, "Comanda", 700, "Produto", 11, "Quantidade", 1, "ValorUnitario", 6)
@@ -60,7 +60,7 @@ Public Class StatusEntregaTests
             Assert.That(lEnviada, [Does].Not.Contain("&").And.Not.Contain(" ").And.Contain("Ana%20%26%20Rui"))
             Dim lMensagem As String = Uri.UnescapeDataString(lEnviada)
             Assert.That(lMensagem, [Does].StartWith("Olá, Ana & Rui!" & vbLf & vbLf & "Gostaríamos de informar que seu pedido [700] *acabou de sair para a entrega!*" & vbLf & vbLf))
-            Assert.That(lMensagem, [Does].Contain(" • 2 x PIZZA (R$ 30,00 cada)" & vbLf & "     *Adicionais: " & vbLf & "          BORDA (R$ 5,00)" & vbLf))
+            Assert.That(lMensagem, [Does].Contain(" • 2 x PIZZA (R$ 30,00 cada)" & vbLf & "     *Adicionais: " & vbLf & "          BORDA+CHEDDAR (R$ 5,00)" & vbLf))
             Assert.That(lMensagem, [Does].Contain(" • 1 x REFRI (R$ 6,00)" & vbLf))
             Assert.That(lMensagem, [Does].Contain("*Forma de Pgto: PIX*"))
             ' Products: 2 x 30,00 + 2 x 5,00 + 6,00; then the delivery fee.
