@@ -17,7 +17,7 @@ Partial Public Class ClienteTests
     ''' Runs byAcao and answers each message box it shows (OK, or byResposta where it asks Yes or
     ''' No); gives back their texts. A modal box would otherwise wait forever under the tests.
     ''' </summary>
-    Private Shared Function Mensagens(byAcao As Action, Optional byResposta As DialogResult = DialogResult.Yes) As List(Of String)
+    Friend Shared Function Mensagens(byAcao As Action, Optional byResposta As DialogResult = DialogResult.Yes) As List(Of String)
         Dim lTextos As New List(Of String)
         Dim lTimer As New Timer With {.Interval = 50}
         AddHandler lTimer.Tick,

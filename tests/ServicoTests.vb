@@ -49,7 +49,7 @@ Public Class ServicoTests
 
         ' A where that compares a text column, with its quotes.
         Dim lExcluiu As Boolean
-        Assert.That(CaixasDeMensagem.Respondendo(Sub() lExcluiu = ExclusaoService("Comanda", "WHERE Produto = 300 AND Observacao = 'sem cebola d''água'")), [Is].Empty)
+        Assert.That(ClienteTests.Mensagens(Sub() lExcluiu = ExclusaoService("Comanda", "WHERE Produto = 300 AND Observacao = 'sem cebola d''água'")), [Is].Empty)
         Assert.That(lExcluiu, [Is].True)
         lRs.OpenService("SELECT Produto FROM Comanda", "Comanda", "GERAL")
         Assert.That(lRs.RecordCount, [Is].EqualTo(1))
@@ -64,26 +64,3 @@ Public Class ServicoTests
         Assert.That(ExecuteServiceID("INSERT INTO TabelaQueNaoExiste (A) VALUES (1)", "GERAL", Guid.NewGuid, False, False), [Is].EqualTo(0))
     End Sub
 End Class
-
-''' <summary>
-''' Answers OK to each message box byAcao shows, as a modal box would otherwise wait forever under
-''' the tests; gives back their texts.
-''' </summary>
-Friend Module CaixasDeMensagem
-    Public Function Respondendo(byAcao As Action) As List(Of String)
-        Dim lTextos As New List(Of String)
-        Using lTimer As New System.Windows.Forms.Timer With {.Interval = 50}
-            AddHandler lTimer.Tick,
-                Sub()
-                    For Each lCaixa As System.Windows.Forms.Form In System.Windows.Forms.Application.OpenForms.Cast(Of System.Windows.Forms.Form).ToList
-                        If lCaixa.GetType.Name <> "MessageBoxForm" OrElse Not lCaixa.Visible Then Continue For
-                        lTextos.Add(CStr(lCaixa.GetType.GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(lCaixa)))
-                        lCaixa.DialogResult = System.Windows.Forms.DialogResult.OK
-                    Next
-                End Sub
-            lTimer.Start()
-            byAcao()
-        End Using
-        Return lTextos
-    End Function
-End Module
