@@ -671,7 +671,6 @@ Public Class RptComandas
         If byPontilhado Then
             mCB.SetLineDash(byUnitsOnDash, 1)
         End If
-        If byPontilhado Then mCB.SetLineDash(byUnitsOnDash, 1)
         mCB.Stroke()
         ' Resets to a solid line so later strokes on the same content are not dashed.
         If byPontilhado Then mCB.SetLineDash(0)
@@ -817,25 +816,17 @@ Public Class RptComandas
 				Next
 				' Prints what is left of this wrapped line before the next line starts.
 				If mLinha <> "" Then
-					mCB.SetColorFill(If(byForeColor, BaseColor.BLACK))
-					Call PDFTexto(byPosicaoX, byPosicaoY, byFonte, byTamanho, byAlinhamento, byTipo, mLinha, 0, byForeColor)
-					byPosicaoY -= byEspacamentoEntreLinhas
-					mLinha = ""
+                    If byForeColor is Nothing Then
+                        mCB.SetColorFill(BaseColor.BLACK)
+                        Call PDFTexto(byPosicaoX, byPosicaoY, byFonte, byTamanho, byAlinhamento, byTipo, mLinha)
+                        byPosicaoY -= byEspacamentoEntreLinhas
+                    Else
+                        mCB.SetColorFill(byForeColor)
+                        Call PDFTexto(byPosicaoX, byPosicaoY, byFonte, byTamanho, byAlinhamento, byTipo, mLinha, 0, byForeColor)
+                        byPosicaoY -= byEspacamentoEntreLinhas
+                    End If
 				End If
 			End If
 		Next
-
-		' Prints whatever is left of the last wrapped line.
-		If mLinha <> "" Then
-            If byForeColor is Nothing Then
-                mCB.SetColorFill(BaseColor.BLACK)
-                Call PDFTexto(byPosicaoX, byPosicaoY, byFonte, byTamanho, byAlinhamento, byTipo, mLinha)
-                byPosicaoY -= byEspacamentoEntreLinhas
-            Else
-                mCB.SetColorFill(byForeColor)
-                Call PDFTexto(byPosicaoX, byPosicaoY, byFonte, byTamanho, byAlinhamento, byTipo, mLinha, 0, byForeColor)
-                byPosicaoY -= byEspacamentoEntreLinhas
-            End If
-		End If
     End sub
 End Class

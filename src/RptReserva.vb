@@ -894,28 +894,20 @@ Public Class RptReserva
 
                 ' Draws the words still pending from this line before the next line starts.
                 If xLinha <> "" Then
-                    cb.SetColorFill(If(byForeColor, BaseColor.BLACK))
-                    PDFTexto(byPosicaoX, byPosicaoY, byFonte, byTamanho, byAlinhamento, byTipo, xLinha, 0, byForeColor)
-                    byPosicaoY -= byEspacamentoEntreLinhas
-                    xLinha = ""
+                    If byForeColor Is Nothing Then
+                        cb.SetColorFill(BaseColor.BLACK)
+                        PDFTexto(byPosicaoX, byPosicaoY, byFonte, byTamanho, byAlinhamento, byTipo, xLinha)
+                        byPosicaoY -= byEspacamentoEntreLinhas
+                    Else
+                        cb.SetColorFill(byForeColor)
+                        PDFTexto(byPosicaoX, byPosicaoY, byFonte, byTamanho, byAlinhamento, byTipo, xLinha, 0, byForeColor)
+                        byPosicaoY -= byEspacamentoEntreLinhas
+                    End If
                 End If
 
             End If
 
         Next
-
-        ' Draws the words still pending after the last split.
-        If xLinha <> "" Then
-            If byForeColor Is Nothing Then
-                cb.SetColorFill(BaseColor.BLACK)
-                PDFTexto(byPosicaoX, byPosicaoY, byFonte, byTamanho, byAlinhamento, byTipo, xLinha)
-                byPosicaoY -= byEspacamentoEntreLinhas
-            Else
-                cb.SetColorFill(byForeColor)
-                PDFTexto(byPosicaoX, byPosicaoY, byFonte, byTamanho, byAlinhamento, byTipo, xLinha, 0, byForeColor)
-                byPosicaoY -= byEspacamentoEntreLinhas
-            End If
-        End If
 
     End Sub
 #End Region
