@@ -1,3 +1,0 @@
-Partial Public Class PrincipalWindow
-    Inherits System.Windows.Window
-End Class
