@@ -44,40 +44,40 @@ Partial Module Module3
         Dim impCmdByte As String = ""
         ' ISO-8859-1 maps each byte 0–255 to one character, so command bytes go into the string
         ' unchanged.
-        Dim encCP860 As System.Text.Encoding = System.Text.Encoding.GetEncoding("iso-8859-1")
-        Dim encCp437 As System.Text.Encoding = System.Text.Encoding.GetEncoding("IBM860")
+        Dim encLatin1 As System.Text.Encoding = System.Text.Encoding.GetEncoding("iso-8859-1")
+        Dim encCP860 As System.Text.Encoding = System.Text.Encoding.GetEncoding("IBM860")
         ' The QR store command counts its 3 header bytes (49, 80, 48) plus the data, split into
         ' low and high bytes; 20 characters give 23 → 23, 0 and 300 give 303 → 47, 1.
-        Dim argDataLenB1 As Integer = byDataStr.Length + 3
-        Dim argDataLenB4 As Byte = argDataLenB1 Mod 256
-        Dim argDataLenB3 As Byte = argDataLenB1 \ 256
+        Dim argDataLen As Integer = byDataStr.Length + 3
+        Dim argDataLenLow As Byte = argDataLen Mod 256
+        Dim argDataLenHigh As Byte = argDataLen \ 256
 
         impCmdByte = impCmdByte & ARG_RESET_IMP
         impCmdByte = impCmdByte & ARG_ALINHA_CENTRO
 
         If byPrint_2D = True Then
 
-            impCmdByte = impCmdByte & encCP860.GetString(
+            impCmdByte = impCmdByte & encLatin1.GetString(
             {29, 40, 107, 4, 0, 49, 65, 50, 0}) ''QR Modelo: 49 [2º Parâmetro]
 
-            impCmdByte = impCmdByte & encCP860.GetString(
+            impCmdByte = impCmdByte & encLatin1.GetString(
             {29, 40, 107, 3, 0, 49, 67, 8}) ''QR Tamanho: [8]
 
-            impCmdByte = impCmdByte & encCP860.GetString(
+            impCmdByte = impCmdByte & encLatin1.GetString(
             {29, 40, 107, 3, 0, 49, 69, 48}) ''QR Nível Tolerância ao conteúdo
 
-            impCmdByte = impCmdByte & encCP860.GetString(
-            {29, 40, 107, argDataLenB4, argDataLenB3, 49, 80, 48}) ''QR Código
+            impCmdByte = impCmdByte & encLatin1.GetString(
+            {29, 40, 107, argDataLenLow, argDataLenHigh, 49, 80, 48}) ''QR Código
 
             impCmdByte = impCmdByte & byDataStr
 
-            impCmdByte = impCmdByte & encCP860.GetString(
+            impCmdByte = impCmdByte & encLatin1.GetString(
             {29, 40, 107, 3, 0, 49, 81, 48}) ''QR Imprimir
 
         End If
 
         If byPrint_1D Then
-            Dim tipoBarras As Integer = 1
+            Dim larguraBarras As Integer = 1
 
             ' Printers named Bematech or Grafica keep barcode width 1 and no break after the QR
             ' code; all others get width 2.
@@ -85,24 +85,24 @@ Partial Module Module3
             Else
                 If byPrint_2D Then impCmdByte = impCmdByte & vbCrLf
 
-                tipoBarras = 2
+                larguraBarras = 2
             End If
 
-            impCmdByte = impCmdByte & encCp437.GetString(
+            impCmdByte = impCmdByte & encCP860.GetString(
             {29, 104, 50}) ''Altura: [50]
 
-            impCmdByte = impCmdByte & encCp437.GetString(
-            {29, 119, tipoBarras}) ''Aumento/Zoom
+            impCmdByte = impCmdByte & encCP860.GetString(
+            {29, 119, larguraBarras}) ''Aumento/Zoom
 
-            impCmdByte = impCmdByte & encCp437.GetString(
+            impCmdByte = impCmdByte & encCP860.GetString(
             {29, 102, 1})
 
-            impCmdByte = impCmdByte & encCp437.GetString(
+            impCmdByte = impCmdByte & encCP860.GetString(
             {29, 72, 0}) ''Tipo/Mostra imprimir 1/2D 0=Não|1 = Sim
 
             ' The count adds 2 for the "{A" prefix sent before the data, so it fits one byte only
             ' up to 253 data characters.
-            impCmdByte = impCmdByte & encCp437.GetString(
+            impCmdByte = impCmdByte & encCP860.GetString(
             {29, 107, 73, byDataStr.Length + 2}) ''1D
 
             impCmdByte = impCmdByte & "{A" & byDataStr
