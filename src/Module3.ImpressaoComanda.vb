@@ -15,7 +15,7 @@ Partial Module Module3
     End Sub
 
     Public Sub CarregaImpressoraLocal()
-        Dim PrinterUchamada = New PrinterSettings, byPrinterConfig As String
+        Dim PrinterPadrao = New PrinterSettings, byPrinterConfig As String
 
         ' The setting is stored under the process name, so renaming the executable loses the
         ' configured printer.
@@ -30,8 +30,8 @@ Partial Module Module3
                     glPrinter = byPrinterConfig
                 End If
             Else
-                If PrinterUchamada.PrinterName = PrinterSettings.InstalledPrinters(v) Then
-                    glPrinter = PrinterUchamada.PrinterName
+                If PrinterPadrao.PrinterName = PrinterSettings.InstalledPrinters(v) Then
+                    glPrinter = PrinterPadrao.PrinterName
                 End If
             End If
         Next
