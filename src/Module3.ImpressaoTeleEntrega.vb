@@ -5,7 +5,7 @@ Partial Module Module3
     Public Function MontaImpressao_ImpressoraTCPIP_TeleEntrega(byComandaTeleEntrega As Double, bySetor As Integer, byStatus As String, Optional byConferencia As Boolean = False, Optional bySetor2 As Integer = 0, Optional byTerminal As Double = 0) As String
         Dim rsComanda As New Recordset
         Dim byRetorno As String = ""
-        Dim TotalAlturaItens As Double = 0
+        Dim LarguraColunaQuantidade As Double = 0
         Dim TotalGeral As Double = 0
         Dim lgU As Integer
         Dim lgI As Integer
@@ -191,12 +191,12 @@ Partial Module Module3
             ' 7. This loop leaves the recordset at EOF.
             If glImprimirPontilhadoEntreItens = False Then
                 Do While Not rsComanda.EOF
-                    If Len(rsComanda.Fields("Quantidade").ToString()) > TotalAlturaItens Then
-                        TotalAlturaItens = Len(rsComanda.Fields("Quantidade").ToString())
+                    If Len(rsComanda.Fields("Quantidade").ToString()) > LarguraColunaQuantidade Then
+                        LarguraColunaQuantidade = Len(rsComanda.Fields("Quantidade").ToString())
                     End If
                     rsComanda.MoveNext()
                 Loop
-                TotalAlturaItens = TotalAlturaItens + 3
+                LarguraColunaQuantidade = LarguraColunaQuantidade + 3
             End If
 
             ' Rewinds the recordset after the width loop so the item loop starts at the first row.
@@ -208,7 +208,7 @@ Partial Module Module3
                 If glImprimirPontilhadoEntreItens = True Then
                     ' With dotted separators, each item gets its own width: its quantity length
                     ' plus 3.
-                    TotalAlturaItens = Len(rsComanda.Fields("Quantidade").ToString()) + 3
+                    LarguraColunaQuantidade = Len(rsComanda.Fields("Quantidade").ToString()) + 3
                 End If
                 Dim strLetraItem As String = rsComanda.Fields("Unidade")
 
@@ -226,9 +226,9 @@ Partial Module Module3
                 ' Conference copies pass the order number and add nothing to TotalGeral. Sector
                 ' copies pass 0 and sum ValorUnitario as stored on each row.
                 If byConferencia = True Then
-                    byRetorno = byRetorno & MontaAdicionaisObservacaoImpressaoTCPIP(rsComanda.Fields("Quantidade"), strLetraItem & rsComanda.Fields("Item"), TotalAlturaItens, rsComanda.Fields("Adicionais"), rsComanda.Fields("Observacao"), rsComanda.RecordCount, 37, rsComanda.Fields("ValorUnitario"), byComandaTeleEntrega, rsComanda.Fields("SequencialDia"), "", True, rsComanda.Fields("ValorProduto"))
+                    byRetorno = byRetorno & MontaAdicionaisObservacaoImpressaoTCPIP(rsComanda.Fields("Quantidade"), strLetraItem & rsComanda.Fields("Item"), LarguraColunaQuantidade, rsComanda.Fields("Adicionais"), rsComanda.Fields("Observacao"), rsComanda.RecordCount, 37, rsComanda.Fields("ValorUnitario"), byComandaTeleEntrega, rsComanda.Fields("SequencialDia"), "", True, rsComanda.Fields("ValorProduto"))
                 Else
-                    byRetorno = byRetorno & MontaAdicionaisObservacaoImpressaoTCPIP(rsComanda.Fields("Quantidade"), strLetraItem & rsComanda.Fields("Item"), TotalAlturaItens, rsComanda.Fields("Adicionais"), rsComanda.Fields("Observacao"), rsComanda.RecordCount, 37, rsComanda.Fields("ValorUnitario"), 0, rsComanda.Fields("SequencialDia"), "", True, rsComanda.Fields("ValorProduto"))
+                    byRetorno = byRetorno & MontaAdicionaisObservacaoImpressaoTCPIP(rsComanda.Fields("Quantidade"), strLetraItem & rsComanda.Fields("Item"), LarguraColunaQuantidade, rsComanda.Fields("Adicionais"), rsComanda.Fields("Observacao"), rsComanda.RecordCount, 37, rsComanda.Fields("ValorUnitario"), 0, rsComanda.Fields("SequencialDia"), "", True, rsComanda.Fields("ValorProduto"))
                     TotalGeral = TotalGeral + rsComanda.Fields("ValorUnitario")
                 End If
 
