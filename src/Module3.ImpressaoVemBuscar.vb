@@ -97,13 +97,13 @@ Partial Module Module3
                 ' customer's registered address in Forcli is used.
                 If pbCodigoEnderecoClienteComandaTeleEntregaVemBuscar = 0 Then
 
-                    Dim rs_curso As New Recordset
+                    Dim rs_Endereco As New Recordset
                     Dim sSQL As String = String.Format("SELECT Endereco FROM ComandaTeleEntrega WHERE ComandaTeleEntrega = {0}", byComandaVemBuscar)
 
-                    rs_curso.OpenService(sSQL, "ComandaTeleEntrega", "GERAL")
+                    rs_Endereco.OpenService(sSQL, "ComandaTeleEntrega", "GERAL")
 
-                    If Not rs_curso.EOF Then
-                        pbCodigoEnderecoClienteComandaTeleEntregaVemBuscar = rs_curso.Fields("Endereco")
+                    If Not rs_Endereco.EOF Then
+                        pbCodigoEnderecoClienteComandaTeleEntregaVemBuscar = rs_Endereco.Fields("Endereco")
                     End If
                 End If
 
