@@ -410,11 +410,11 @@ Partial Module Module3
             Optional byQtdeEspacosComecoLinhas As Integer = 0,
             Optional byValorUnitario As String = "") As String
         Dim fParagrafo As String = ""
-        Dim UltimoParagrafo As String = ""
+        Dim PalavrasNaoJustifica As String = ""
         Dim pos As Integer
-        Dim espacos() As String
+        Dim linhas() As String
 
-        ReDim espacos(0)
+        ReDim linhas(0)
 
         If byEspacoPrimeiraLinha > 0 Then
             ' The placeholder takes up the first-line indent while words are measured. Spaces
@@ -443,7 +443,7 @@ Partial Module Module3
             If Len(palavras(p)) + Len(fParagrafo) < byNumeroColunas - byQtdeEspacosComecoLinhas Then 'if the current line len < max line len then add a word and a space to it
                 fParagrafo = Trim(fParagrafo & " " & palavras(p))
 
-                If p < byQtdePalavrasNaoJustifica Then UltimoParagrafo = Trim(UltimoParagrafo & " " & palavras(p))
+                If p < byQtdePalavrasNaoJustifica Then PalavrasNaoJustifica = Trim(PalavrasNaoJustifica & " " & palavras(p))
 
             Else
                 ' The word that didn't fit is retried on the next line. So every word must fit in
@@ -454,8 +454,8 @@ Partial Module Module3
                 lnTamLinha = Len(fParagrafo)
 
                 Dim lnPosAux As Integer
-                If Len(UltimoParagrafo) > 0 Then
-                    lnPosAux = Len(UltimoParagrafo)
+                If Len(PalavrasNaoJustifica) > 0 Then
+                    lnPosAux = Len(PalavrasNaoJustifica)
                 Else
                     lnPosAux = 1
                 End If
@@ -481,17 +481,17 @@ Partial Module Module3
                     End If
                 Next
 
-                ReDim Preserve espacos(UBound(espacos) + 1)
+                ReDim Preserve linhas(UBound(linhas) + 1)
 
                 If byValorUnitario <> "" And y = 0 Then
                     ' Only the first line gets the value, placed so it ends at column 48. With
                     ' 38 columns and "12,50", 48-38-5 leaves 5 spaces.
-                    espacos(y) = StrDup(byQtdeEspacosComecoLinhas, " ") _
+                    linhas(y) = StrDup(byQtdeEspacosComecoLinhas, " ") _
                     & fParagrafo _
                     & StrDup(48 - byNumeroColunas - Len(byValorUnitario), " ") _
                     & byValorUnitario & vbCrLf
                 Else
-                    espacos(y) = StrDup(byQtdeEspacosComecoLinhas, " ") & fParagrafo & vbCrLf
+                    linhas(y) = StrDup(byQtdeEspacosComecoLinhas, " ") & fParagrafo & vbCrLf
                 End If
 
                 y = y + 1
@@ -504,27 +504,27 @@ Partial Module Module3
             If byValorUnitario <> "" Then
                 ' A single line gives the gap from its real length, so the value still ends at
                 ' column 48.
-                espacos(y) = StrDup(byQtdeEspacosComecoLinhas, " ") _
+                linhas(y) = StrDup(byQtdeEspacosComecoLinhas, " ") _
                     & fParagrafo _
                     & StrDup(48 - byQtdeEspacosComecoLinhas - Len(fParagrafo) - Len(byValorUnitario), " ") _
                     & byValorUnitario
             Else
-                espacos(y) = StrDup(byQtdeEspacosComecoLinhas, " ") & fParagrafo
+                linhas(y) = StrDup(byQtdeEspacosComecoLinhas, " ") & fParagrafo
             End If
         Else
             ' The last line is never widened.
-            espacos(y) = StrDup(byQtdeEspacosComecoLinhas, " ") & fParagrafo
+            linhas(y) = StrDup(byQtdeEspacosComecoLinhas, " ") & fParagrafo
         End If
 
         fParagrafo = ""
 
-        For i = 0 To UBound(espacos)
+        For i = 0 To UBound(linhas)
             If i = 0 Then
                 ' This replaces the first byEspacoPrimeiraLinha characters of the first line with
                 ' spaces. That is where the placeholder sits when byQtdeEspacosComecoLinhas is 0.
-                fParagrafo = Space(byEspacoPrimeiraLinha) & Right(espacos(i), Len(espacos(i)) - byEspacoPrimeiraLinha)
+                fParagrafo = Space(byEspacoPrimeiraLinha) & Right(linhas(i), Len(linhas(i)) - byEspacoPrimeiraLinha)
             Else
-                fParagrafo = fParagrafo & espacos(i)
+                fParagrafo = fParagrafo & linhas(i)
             End If
         Next
 
