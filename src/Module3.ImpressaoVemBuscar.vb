@@ -318,7 +318,7 @@ Partial Module Module3
             Texto = Texto & StrDup(48, "-") & vbNewLine
 
             '30.10.2014 - Correção de capturar Transferência do mesmo setor indepontende do local do qual saiu
-            Texto = Texto & MontaRodapeImpressaoTCPIP(CDate(Now), bySetor, byTerminal)
+            Texto = Texto & MontaRodapeImpressaoTCPIP(Now, bySetor, byTerminal)
         End If
 
         Return Texto & vbNewLine

@@ -207,12 +207,12 @@ Partial Module Module3
 
         'cria stream vazia a ser retornada com um array de bytes
         'set para inicializar a impressora
-        binWriter.Write(CChar(ChrW(27)))
-        binWriter.Write(CChar(ChrW(64))) 'ESC (@)
+        binWriter.Write(ChrW(27))
+        binWriter.Write(ChrW(64)) 'ESC (@)
         ' ESC 3 24 sets line spacing to 24 dots, one band high. Each band's CR LF then feeds
         ' exactly to the next band with no white gap.
-        binWriter.Write(CChar(ChrW(27)))
-        binWriter.Write(CChar(ChrW(51))) ' = "3"
+        binWriter.Write(ChrW(27))
+        binWriter.Write(ChrW(51)) ' = "3"
         binWriter.Write(CByte(24))
 
         Dim Linha As Integer = 0
@@ -227,8 +227,8 @@ Partial Module Module3
                 Next
             End If
 
-            binWriter.Write(CChar(ChrW(27)))
-            binWriter.Write(CChar(ChrW(42))) ' = "*"
+            binWriter.Write(ChrW(27))
+            binWriter.Write(ChrW(42)) ' = "*"
             ' ESC * 33 is the 24-dot double-density bit-image mode. The three bytes per column in
             ' the loop below match this mode.
             binWriter.Write(CByte(33))
@@ -254,7 +254,7 @@ Partial Module Module3
                         ' get the bit at aPos, iff aPos is inside the byte array
                         Dim black As Boolean = If(aPos < bmData.Dots.Length, bmData.Dots(aPos), False)
                         ' set the bit in data at position i to value black
-                        data = data Or CByte(CInt(If(black, 1, 0)) << (7 - i))
+                        data = data Or CByte(If(black, 1, 0) << (7 - i))
                     Next
 
                     binWriter.Write(data)
@@ -267,8 +267,8 @@ Partial Module Module3
         End While
         ' Line spacing goes back to 30 dots so the text after the logo isn't packed at band
         ' height.
-        binWriter.Write(CChar(ChrW(27)))
-        binWriter.Write(CChar(ChrW(51))) ' = "3"
+        binWriter.Write(ChrW(27))
+        binWriter.Write(ChrW(51)) ' = "3"
         binWriter.Write(CByte(30))
         binWriter.Flush()
 
@@ -287,7 +287,7 @@ Partial Module Module3
                 Dim pixelColor As Drawing.Color = BM.GetPixel(x, y)
                 ' Weighted luminance with a threshold of 200. Any pixel darker than that prints as
                 ' a dot. Gray (150,150,150) prints, white (255,255,255) does not.
-                Dim luminance As Integer = CInt(CDbl(pixelColor.R) * 0.3 + CDbl(pixelColor.G) * 0.59 + CDbl(pixelColor.B) * 0.11)
+                Dim luminance As Integer = CInt(pixelColor.R * 0.3 + pixelColor.G * 0.59 + pixelColor.B * 0.11)
                 dotBits(index) = (luminance < threshold)
                 ' Dots are stored row by row, index y*Width + x. ConvertImagetoBytes reads aPos
                 ' with that same layout.
