@@ -236,7 +236,6 @@ Partial Module Module3
     Public Function RetornaQtdeAdicionaisExtras(byComandaTeleEntrega As Double, byPos As Integer) As Integer
         Dim byStr As String = ""
         Dim rs As New Recordset
-        Dim _pos As Integer
 
         RetornaQtdeAdicionaisExtras = 0
         byStr = "select QtdeAdicionais from ComandaTeleEntrega where ComandaTeleEntrega = " & byComandaTeleEntrega
@@ -246,8 +245,7 @@ Partial Module Module3
             ' Example: "2,0,1" with byPos 2 returns 1. A position past the end throws, and no row
             ' returns 0.
             Dim add() = Split(rs.Fields("QtdeAdicionais"), ",")
-            _pos = add(byPos)
-            RetornaQtdeAdicionaisExtras = _pos
+            RetornaQtdeAdicionaisExtras = add(byPos)
         End If
 
     End Function

@@ -245,11 +245,7 @@ Partial Module Module3
             If (glImprimirValoresETotais Or byConferencia) And (glUF <> "SC") Then
                 Texto = Texto & StrDup(48, "-") & vbNewLine
                 If byConferencia Then
-                    Dim TotalComanda As Double
-
-                    TotalComanda = RetornaValorTotalComandaTeleEntrega(bySetor, byComandaVemBuscar)
-
-                    Texto = Texto & MudaFonte_ESC_POS(CentralizarTexto("TOTAL: R$ " & Format(TotalComanda, "#,##0.00") & "", , False), True, True, False) & vbNewLine
+                    Texto = Texto & MudaFonte_ESC_POS(CentralizarTexto("TOTAL: R$ " & Format(RetornaValorTotalComandaTeleEntrega(bySetor, byComandaVemBuscar), "#,##0.00") & "", , False), True, True, False) & vbNewLine
                 Else
                     Texto = Texto & MudaFonte_ESC_POS(CentralizarTexto("TOTAL: R$ " & Format(TotalComandaVemBuscar, "#,##0.00") & "", , False), True, True, False) & vbNewLine
                 End If
