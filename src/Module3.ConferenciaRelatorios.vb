@@ -82,8 +82,8 @@ Partial Module Module3
                         MsgImpressao = Imprimir_TCPIP(rst.Fields("MarcaModelo"), rst.Fields("IP"), rst.Fields("Porta"), StrImpressao)
 
                         If MsgImpressao <> "" Then
-                            ExibeMensagem(MsgImpressao & Chr(13) & Chr(10) & "IP: " & rst.Fields("IP") & ":" & rst.Fields("Porta") & Chr(13) & Chr(10) _
-                                          & "Marca/Modelo: " & rst.Fields("MarcaModelo") & Chr(13) & Chr(10) _
+                            ExibeMensagem(MsgImpressao & vbCrLf & "IP: " & rst.Fields("IP") & ":" & rst.Fields("Porta") & vbCrLf _
+                                          & "Marca/Modelo: " & rst.Fields("MarcaModelo") & vbCrLf _
                                           & "Setor: " & rst.Fields("Setor"), DialogTypes.TipoMensagemMSGBOX.OK, DialogTypes.TipoMensagemIconeMSGBOX.Informacao)
                         End If
                     End If
@@ -139,8 +139,8 @@ Partial Module Module3
                     MsgImpressao = Imprimir_TCPIP(rst.Fields("MarcaModelo"), rst.Fields("IP"), rst.Fields("Porta"), StrImpressao)
 
                     If MsgImpressao <> "" Then
-                        ExibeMensagem(MsgImpressao & Chr(13) & Chr(10) & "IP: " & rst.Fields("IP") & ":" & rst.Fields("Porta") & Chr(13) & Chr(10) _
-                                      & "Marca/Modelo: " & rst.Fields("MarcaModelo") & Chr(13) & Chr(10) _
+                        ExibeMensagem(MsgImpressao & vbCrLf & "IP: " & rst.Fields("IP") & ":" & rst.Fields("Porta") & vbCrLf _
+                                      & "Marca/Modelo: " & rst.Fields("MarcaModelo") & vbCrLf _
                                       & "Setor: " & rst.Fields("Setor"), DialogTypes.TipoMensagemMSGBOX.OK, DialogTypes.TipoMensagemIconeMSGBOX.Informacao)
                     End If
 
