@@ -296,7 +296,7 @@ Public Class RptReserva
         'Status
         xPdfPCell = CriaPDFCelula("STATUS", Font.FontFamily.TIMES_ROMAN, 9.75, BaseColor.RED, 1, 1, 0, "")
         xCells.Add(xPdfPCell)
-        xPdfPCell.HorizontalAlignment = 1
+        xPdfPCell.HorizontalAlignment = Element.ALIGN_CENTER
         xColumnsWidth(5) = Utilities.MillimetersToPoints(25)
 
         Dim xAltura As Double = PDFTabelaLinha(fX, fY + fCampoAltura + 1, xCells, xColumnsWidth, False)
@@ -368,7 +368,7 @@ Public Class RptReserva
 
         xPdfPCell = CriaPDFCelula(byStatus, Font.FontFamily.TIMES_ROMAN, 9.75, BaseColor.RED, 0, 1, 0, xCor)
         xCells.Add(xPdfPCell)
-        xPdfPCell.HorizontalAlignment = 1
+        xPdfPCell.HorizontalAlignment = Element.ALIGN_CENTER
         xColumnsWidth(5) = Utilities.MillimetersToPoints(25)
 
         ' Measures the row only (bySimularAltura True) and draws nothing, so the page-break test
@@ -447,7 +447,7 @@ Public Class RptReserva
         'valor
         xPdfPCell = CriaPDFCelula(byPessoas, Font.FontFamily.TIMES_ROMAN, 9.75, BaseColor.RED, 1, 0, 0, "")
         xCells.Add(xPdfPCell)
-        xPdfPCell.HorizontalAlignment = 0
+        xPdfPCell.HorizontalAlignment = Element.ALIGN_LEFT
         xColumnsWidth(5) = Utilities.MillimetersToPoints(37)
 
         Dim xAltura As Double = PDFTabelaLinha(fX, fY + fCampoAltura + 1, xCells, xColumnsWidth, False)
@@ -640,7 +640,7 @@ Public Class RptReserva
         'converte o bitmap de Image para iTextImage
         Dim xImage = iTextSharp.text.Image.GetInstance(byImagem, System.Drawing.Imaging.ImageFormat.Png)
 
-        xImage.Alignment = 5
+        xImage.Alignment = Element.ALIGN_MIDDLE
         xImage.ScaleToFit(byWidht, byHeight)
 
         'Centraliza Verticalmente
