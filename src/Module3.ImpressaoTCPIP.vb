@@ -83,8 +83,8 @@ Partial Module Module3
             STR = STR & Convert.ToDateTime(mReg.Fields("DataHora")).ToString("dd/MM/yyyy") & " "
             STR = STR & Convert.ToDateTime(mReg.Fields("DataHora")).ToString("HH:mm:ss") & vbCrLf
         Else
-            STR = STR & Convert.ToDateTime(byData).ToString("dd/MM/yyyy") & " "
-            STR = STR & Convert.ToDateTime(byData).ToString("HH:mm:ss") & vbCrLf
+            STR = STR & byData.ToString("dd/MM/yyyy") & " "
+            STR = STR & byData.ToString("HH:mm:ss") & vbCrLf
         End If
 
         If glVendedor <> 0 Then
