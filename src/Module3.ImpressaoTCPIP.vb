@@ -105,21 +105,21 @@ Partial Module Module3
 
     Public Function MontaCabecalhoTeleEntrega(ByVal byConferencia As Boolean, Optional ByVal byComandaTeleEntrega As Double = 0.0R) As String
         Dim STR As String = ""
-        Dim bySTR1 As String
+        Dim bySQL As String
         Dim byTeleEntrega As String = "TELE ENTREGA"
         Dim mReg As New Recordset
 
         ' When Origem is 1, the order must have StatusPedido <> 0 for either field to count. A
         ' filled TeleEntrega field wins over Entrega, and no match or no row keeps "TELE ENTREGA".
         ' The two leading spaces give "VEM BUSCAR" the same 12-character width as "TELE ENTREGA".
-        bySTR1 = $"SELECT 
+        bySQL = $"SELECT 
                    (CASE WHEN (ComandaTeleEntrega.Origem = 1 AND ComandaTeleEntrega.StatusPedido <> 0 AND ISNULL(ComandaTeleEntrega.TeleEntrega, '') <> '') OR (ComandaTeleEntrega.Origem = 0 AND ISNULL(ComandaTeleEntrega.TeleEntrega, '') <> '') THEN 'TELE ENTREGA'
                    WHEN (ComandaTeleEntrega.Origem = 1 AND ComandaTeleEntrega.StatusPedido <> 0 AND ISNULL(ComandaTeleEntrega.Entrega, '') <> '') OR (ComandaTeleEntrega.Origem = 0 AND ISNULL(ComandaTeleEntrega.Entrega, '') <> '') THEN '  VEM BUSCAR'
                    ELSE 'TELE ENTREGA' END) AS Nome  
                    From ComandaTeleEntrega 
                    WHERE ComandaTeleEntrega = {byComandaTeleEntrega}"
 
-        mReg.OpenService(bySTR1, "ComandaTeleEntrega", "GERAL", False, True, 0)
+        mReg.OpenService(bySQL, "ComandaTeleEntrega", "GERAL", False, True, 0)
         If Not mReg.EOF Then
             byTeleEntrega = mReg.Fields("Nome")
         End If
@@ -203,7 +203,7 @@ Partial Module Module3
             If glCaminhoLogo <> "" Then
                 Dim bmLOGO As Bitmap
                 Dim iWidth As Integer
-                Dim binaryString As Byte()
+                Dim bytesLogo As Byte()
 
                 bmLOGO = Image.FromFile(glCaminhoLogo, True)
 
@@ -211,7 +211,7 @@ Partial Module Module3
                 ' logos give a negative value. CInt rounds halves to even.
                 iWidth = CInt(24 - ((bmLOGO.Width / 12) / 2))
 
-                binaryString = ConvertImagetoBytes(bmLOGO, iWidth)
+                bytesLogo = ConvertImagetoBytes(bmLOGO, iWidth)
                 bmLOGO.Dispose()
 
                 Dim i As Byte = 0
@@ -221,21 +221,21 @@ Partial Module Module3
                 ' OverflowException.
                 For Each STR In Split(Message, "{([LOGOTIPO])}")
                     If i > 0 Then
-                        RawPrinterHelper.SendBytesToPrinter_2(PrinterIP, binaryString)
+                        RawPrinterHelper.SendBytesToPrinter_2(PrinterIP, bytesLogo)
                     End If
 
                     i += 1
 
                     ' IBM860 is the Portuguese DOS code page, so accented Portuguese letters are
                     ' sent as single bytes. Characters outside it are replaced.
-                    Dim ByteArray2() As Byte = System.Text.Encoding.GetEncoding("IBM860").GetBytes(STR)
-                    RawPrinterHelper.SendBytesToPrinter_2(PrinterIP, ByteArray2)
+                    Dim bytesTexto() As Byte = System.Text.Encoding.GetEncoding("IBM860").GetBytes(STR)
+                    RawPrinterHelper.SendBytesToPrinter_2(PrinterIP, bytesTexto)
 
                 Next
 
             Else
-                Dim ByteArray2() As Byte = System.Text.Encoding.GetEncoding("IBM860").GetBytes(Message)
-                RawPrinterHelper.SendBytesToPrinter_2(PrinterIP, ByteArray2)
+                Dim bytesTexto() As Byte = System.Text.Encoding.GetEncoding("IBM860").GetBytes(Message)
+                RawPrinterHelper.SendBytesToPrinter_2(PrinterIP, bytesTexto)
             End If
 
             Exit Function
@@ -261,32 +261,32 @@ Partial Module Module3
                 If glCaminhoLogo <> "" Then
                     Dim bmLOGO As Bitmap
                     Dim iWidth As Integer
-                    Dim binaryString As Byte()
+                    Dim bytesLogo As Byte()
 
                     bmLOGO = Image.FromFile(glCaminhoLogo, True)
 
                     iWidth = CInt(24 - ((bmLOGO.Width / 12) / 2))
 
-                    binaryString = ConvertImagetoBytes(bmLOGO, iWidth)
+                    bytesLogo = ConvertImagetoBytes(bmLOGO, iWidth)
                     bmLOGO.Dispose()
 
                     Dim i As Byte = 0
 
                     For Each STR In Split(Message, "{([LOGOTIPO])}")
                         If i > 0 Then
-                            NetStr.Write(binaryString, 0, binaryString.Length)
+                            NetStr.Write(bytesLogo, 0, bytesLogo.Length)
                         End If
 
                         i += 1
 
 
-                        Dim ByteArray2() As Byte = System.Text.Encoding.GetEncoding("IBM860").GetBytes(STR)
-                        NetStr.Write(ByteArray2, 0, ByteArray2.Length)
+                        Dim bytesTexto() As Byte = System.Text.Encoding.GetEncoding("IBM860").GetBytes(STR)
+                        NetStr.Write(bytesTexto, 0, bytesTexto.Length)
 
                     Next
                 Else
-                    Dim ByteArray2() As Byte = System.Text.Encoding.GetEncoding("IBM860").GetBytes(Message)
-                    NetStr.Write(ByteArray2, 0, ByteArray2.Length)
+                    Dim bytesTexto() As Byte = System.Text.Encoding.GetEncoding("IBM860").GetBytes(Message)
+                    NetStr.Write(bytesTexto, 0, bytesTexto.Length)
                 End If
 
                 NetStr.Close()
