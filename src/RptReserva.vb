@@ -473,15 +473,15 @@ Public Class RptReserva
             .HorizontalAlignment = Element.ALIGN_LEFT
         }
 
-        Dim xHeaders(byColumnsWidth.Length - 1) As Integer
+        Dim xLarguras(byColumnsWidth.Length - 1) As Integer
 
         For i As Integer = 0 To byColumnsWidth.Length - 1
             ' The widths become whole-number proportions because TotalWidth is locked. Example: 18
             ' mm = 51.02 pt becomes 51.
-            xHeaders(i) = CInt(byColumnsWidth(i))
+            xLarguras(i) = CInt(byColumnsWidth(i))
         Next
 
-        xTable.SetWidths(xHeaders)
+        xTable.SetWidths(xLarguras)
 
         For Each pdfPCell As PdfPCell In pdfPCells
             xTable.AddCell(pdfPCell)
@@ -605,11 +605,11 @@ Public Class RptReserva
         ctBreakText.SetSimpleColumn(x, y, x + w, y + h)
         ctBreakText.Alignment = byAlinhamento
 
-        Dim xFolha As Font
+        Dim xFont As Font
 
-        xFolha = FontFactory.GetFont(byFonte, byTamanho, byTipo)
+        xFont = FontFactory.GetFont(byFonte, byTamanho, byTipo)
 
-        Dim xTexto As Paragraph = New Paragraph(byTexto, xFolha) With {
+        Dim xTexto As Paragraph = New Paragraph(byTexto, xFont) With {
             .Alignment = byAlinhamento,
             .Leading = 0F,
             .MultipliedLeading = byEspacoEntreLinhas,
