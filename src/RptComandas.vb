@@ -122,7 +122,7 @@ Public Class RptComandas
         fPDF.NewPage()
 
         Call MontaCabecalho(mPagina, byTitulo, bySubTitulo)
-        Dim totPessoas As Decimal = 0
+        Dim totItens As Decimal = 0
 
         While Not mRs.EOF
 
@@ -145,7 +145,7 @@ Public Class RptComandas
             End If
 
             ' Quantidade is summed over every row and shown by MontaTotais.
-            totPessoas += mRs.Fields("Quantidade")
+            totItens += mRs.Fields("Quantidade")
             mRs.MoveNext
 
             ' The separator is drawn only between orders, never after the last one, as a light 0.5
@@ -160,7 +160,7 @@ Public Class RptComandas
         If fY - fCampoAltura <= (fAltura - Utilities.MillimetersToPoints(267)) + fCampoAltura Then
 			     Call PreparaProximaPagina(True, mPagina, byTitulo, bySubTitulo)
         End If
-        Call MontaTotais(totPessoas)
+        Call MontaTotais(totItens)
 
         ' The document is closed before the stream so the writer can finish writing into it.
         fPDF.Close()
