@@ -296,7 +296,7 @@ Public Class RptReserva
         'Status
         xPdfPCell = CriaPDFCelula("STATUS", Font.FontFamily.TIMES_ROMAN, 9.75, BaseColor.RED, 1, 1, 0, "")
         xCells.Add(xPdfPCell)
-        xPdfPCell.HorizontalAlignment = 1
+        xPdfPCell.HorizontalAlignment = Element.ALIGN_CENTER
         xColumnsWidth(5) = Utilities.MillimetersToPoints(25)
 
         Dim xAltura As Double = PDFTabelaLinha(fX, fY + fCampoAltura + 1, xCells, xColumnsWidth, False)
@@ -368,7 +368,7 @@ Public Class RptReserva
 
         xPdfPCell = CriaPDFCelula(byStatus, Font.FontFamily.TIMES_ROMAN, 9.75, BaseColor.RED, 0, 1, 0, xCor)
         xCells.Add(xPdfPCell)
-        xPdfPCell.HorizontalAlignment = 1
+        xPdfPCell.HorizontalAlignment = Element.ALIGN_CENTER
         xColumnsWidth(5) = Utilities.MillimetersToPoints(25)
 
         ' Measures the row only (bySimularAltura True) and draws nothing, so the page-break test
@@ -447,7 +447,7 @@ Public Class RptReserva
         'valor
         xPdfPCell = CriaPDFCelula(byPessoas, Font.FontFamily.TIMES_ROMAN, 9.75, BaseColor.RED, 1, 0, 0, "")
         xCells.Add(xPdfPCell)
-        xPdfPCell.HorizontalAlignment = 0
+        xPdfPCell.HorizontalAlignment = Element.ALIGN_LEFT
         xColumnsWidth(5) = Utilities.MillimetersToPoints(37)
 
         Dim xAltura As Double = PDFTabelaLinha(fX, fY + fCampoAltura + 1, xCells, xColumnsWidth, False)
@@ -473,15 +473,15 @@ Public Class RptReserva
             .HorizontalAlignment = Element.ALIGN_LEFT
         }
 
-        Dim xHeaders(byColumnsWidth.Length - 1) As Integer
+        Dim xLarguras(byColumnsWidth.Length - 1) As Integer
 
         For i As Integer = 0 To byColumnsWidth.Length - 1
             ' The widths become whole-number proportions because TotalWidth is locked. Example: 18
             ' mm = 51.02 pt becomes 51.
-            xHeaders(i) = CInt(byColumnsWidth(i))
+            xLarguras(i) = CInt(byColumnsWidth(i))
         Next
 
-        xTable.SetWidths(xHeaders)
+        xTable.SetWidths(xLarguras)
 
         For Each pdfPCell As PdfPCell In pdfPCells
             xTable.AddCell(pdfPCell)
@@ -605,11 +605,11 @@ Public Class RptReserva
         ctBreakText.SetSimpleColumn(x, y, x + w, y + h)
         ctBreakText.Alignment = byAlinhamento
 
-        Dim xFolha As Font
+        Dim xFont As Font
 
-        xFolha = FontFactory.GetFont(byFonte, byTamanho, byTipo)
+        xFont = FontFactory.GetFont(byFonte, byTamanho, byTipo)
 
-        Dim xTexto As Paragraph = New Paragraph(byTexto, xFolha) With {
+        Dim xTexto As Paragraph = New Paragraph(byTexto, xFont) With {
             .Alignment = byAlinhamento,
             .Leading = 0F,
             .MultipliedLeading = byEspacoEntreLinhas,
@@ -640,7 +640,7 @@ Public Class RptReserva
         'converte o bitmap de Image para iTextImage
         Dim xImage = iTextSharp.text.Image.GetInstance(byImagem, System.Drawing.Imaging.ImageFormat.Png)
 
-        xImage.Alignment = 5
+        xImage.Alignment = Element.ALIGN_MIDDLE
         xImage.ScaleToFit(byWidht, byHeight)
 
         'Centraliza Verticalmente
