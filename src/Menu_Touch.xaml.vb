@@ -108,7 +108,7 @@ Partial Public Class PrincipalWindow
             End If
         End If
 
-        On Error GoTo L0
+        On Error GoTo Trata_Erro
 
         If Not fToggleButtonMesas Is Nothing Then
             fToggleButtonMesas.Background = Brushes.White
@@ -120,12 +120,12 @@ Partial Public Class PrincipalWindow
 
         fToggleButtonMesas.Background = glFontFillColor
 
-        Dim txtC = CType(fToggleButtonMesas.FindName("txtCabecalhoMesa"), System.Windows.Controls.TextBlock)
-        Dim Mesa1 = CType(fToggleButtonMesas.FindName("txtMesa"), System.Windows.Controls.TextBlock)
+        Dim txtCabecalhoMesa = CType(fToggleButtonMesas.FindName("txtCabecalhoMesa"), System.Windows.Controls.TextBlock)
+        Dim txtMesa = CType(fToggleButtonMesas.FindName("txtMesa"), System.Windows.Controls.TextBlock)
 
         ' This header-plus-number key lets the leave handler keep this button highlighted while
         ' the action below runs.
-        fTxtMesas = txtC.Text & Mesa1.Text
+        fTxtMesas = txtCabecalhoMesa.Text & txtMesa.Text
 
         If glMesaItens = -6 Then
 
@@ -138,22 +138,22 @@ Partial Public Class PrincipalWindow
         Else
             If glMesaItens = -5 Then
 
-                Dim Mesa11 = ExibeMensagemInputBox("Digite o nº da Mesa para imprimir a Conferência:", "")
+                Dim lcMesaConferencia = ExibeMensagemInputBox("Digite o nº da Mesa para imprimir a Conferência:", "")
 
                 ' In VB a string compared with Nothing is also equal for "", so a blank or
                 ' cancelled entry leaves here.
-                If Mesa11 = Nothing Then
+                If lcMesaConferencia = Nothing Then
                     Exit Sub
                 End If
 
-                If Mesa11.Length = 0 Then
+                If lcMesaConferencia.Length = 0 Then
                     Exit Sub
                 End If
 
                 ' The input is accepted only when SoNumeros returns a non-empty result as long as
                 ' the input itself. For example, "12" passes and "12a" does not.
-                If glCommander.SoNumeros(Mesa11, "").Length = Mesa11.Length And glCommander.SoNumeros(Mesa11, "").Length > 0 Then
-                    Call Imprimir_Gerencial_Conferencia_Comanda_Mesa(glTerminal, Mesa11, 0)
+                If glCommander.SoNumeros(lcMesaConferencia, "").Length = lcMesaConferencia.Length And glCommander.SoNumeros(lcMesaConferencia, "").Length > 0 Then
+                    Call Imprimir_Gerencial_Conferencia_Comanda_Mesa(glTerminal, lcMesaConferencia, 0)
                 Else
                     ExibeMensagem("Mesa inválida!", TipoMensagemMSGBOX.OK, TipoMensagemIconeMSGBOX.Alerta)
                 End If
@@ -184,7 +184,7 @@ Partial Public Class PrincipalWindow
 
         Exit Sub
 
-L0:
+Trata_Erro:
 
         MsgBox("Função MesasButton_Click" & vbCrLf & _
                        "Erro: " & Err.Number & vbCrLf & Err.Description, MsgBoxStyle.Critical, "Erro")
@@ -624,10 +624,10 @@ L0:
 
         Dim tb = CType(sender, System.Windows.Controls.Border)
 
-        Dim txtC = CType(tb.FindName("txtCabecalhoMesa"), System.Windows.Controls.TextBlock)
-        Dim Mesa1 = CType(tb.FindName("txtMesa"), System.Windows.Controls.TextBlock)
+        Dim txtCabecalhoMesa = CType(tb.FindName("txtCabecalhoMesa"), System.Windows.Controls.TextBlock)
+        Dim txtMesa = CType(tb.FindName("txtMesa"), System.Windows.Controls.TextBlock)
 
-        Dim NumeroMesa = txtC.Text & Mesa1.Text
+        Dim NumeroMesa = txtCabecalhoMesa.Text & txtMesa.Text
 
         If fToggleButtonMesas Is Nothing Then
 
@@ -702,11 +702,11 @@ L0:
 
                     ' i follows the DataView position, so this assumes Items is in the same order
                     ' as the DataView.
-                    Dim TmrTrocaCor As DataRowView = ListBoxComandaItens.Items.GetItemAt(i)
+                    Dim loItem As DataRowView = ListBoxComandaItens.Items.GetItemAt(i)
 
                     ' ContainerFromItem returns Nothing for items whose container has not been
                     ' generated; such an item is not highlighted.
-                    Dim ctnr As ListBoxItem = CType(ListBoxComandaItens.ItemContainerGenerator.ContainerFromItem(TmrTrocaCor), ListBoxItem)
+                    Dim ctnr As ListBoxItem = CType(ListBoxComandaItens.ItemContainerGenerator.ContainerFromItem(loItem), ListBoxItem)
 
                     If ctnr IsNot Nothing Then SearchVisualTree(ctnr, "bckBtnItemComanda")
 
