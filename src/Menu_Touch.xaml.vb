@@ -403,13 +403,13 @@ Trata_Erro:
 
         Dim RsComanda As New Recordset
 
-        Dim pbComandaCanc = ExibeMensagemInputBox("Digite o nº da Comanda a ser CANCELADA:", "")
+        Dim lcComandaCanc = ExibeMensagemInputBox("Digite o nº da Comanda a ser CANCELADA:", "")
 
-        If pbComandaCanc = Nothing Or pbComandaCanc.Length = 0 Then Exit Sub
+        If lcComandaCanc = Nothing Or lcComandaCanc.Length = 0 Then Exit Sub
 
-        If glCommander.SoNumeros(pbComandaCanc, "").Length = pbComandaCanc.Length And glCommander.SoNumeros(pbComandaCanc, "").Length > 0 Then
+        If glCommander.SoNumeros(lcComandaCanc, "").Length = lcComandaCanc.Length And glCommander.SoNumeros(lcComandaCanc, "").Length > 0 Then
 
-            If ExibeMensagem("Todos os ítens da Comanda (" & pbComandaCanc & ") serão cancelados!" & vbCrLf & vbCrLf & "Confirma?", TipoMensagemMSGBOX.SimNao, TipoMensagemIconeMSGBOX.Alerta) = True Then
+            If ExibeMensagem("Todos os ítens da Comanda (" & lcComandaCanc & ") serão cancelados!" & vbCrLf & vbCrLf & "Confirma?", TipoMensagemMSGBOX.SimNao, TipoMensagemIconeMSGBOX.Alerta) = True Then
 
                 If glExigirSenha Then
 
@@ -417,7 +417,7 @@ Trata_Erro:
 
                     FormSenha.pbCaption = "Senha para Cancelamento da Comanda"
                     FormSenha.pbOperacao = "CANCELAR ITEM"
-                    FormSenha.pbOBSLog = "Cancelamento da comanda " & pbComandaCanc
+                    FormSenha.pbOBSLog = "Cancelamento da comanda " & lcComandaCanc
 
                     FormSenha.ShowDialog()
 
@@ -433,25 +433,25 @@ Trata_Erro:
 
                 ' Printing to the sectors runs before the rows are deleted.
                 If glImprimirCancelamentos Then
-                    Imprimir_Cancelamento_Setor(0, pbComandaCanc)
+                    Imprimir_Cancelamento_Setor(0, lcComandaCanc)
                 End If
 
                 ' The rows are loaded before any delete so each item's Controle is still there to
                 ' remove its observations. Observations go first, then the tab's item rows.
-                RsComanda.OpenService("Select * from Comanda where Comanda = " & pbComandaCanc, "Comanda", "GERAL", False, True, 0)
+                RsComanda.OpenService("Select * from Comanda where Comanda = " & lcComandaCanc, "Comanda", "GERAL", False, True, 0)
 
                 ' The client link on the tab record is cleared even when the tab has no items.
-                ExecuteService("UPDATE ComandaCadastro SET Cliente = 0 WHERE Codigo = " & pbComandaCanc, "GERAL", Guid.NewGuid(), False, True)
+                ExecuteService("UPDATE ComandaCadastro SET Cliente = 0 WHERE Codigo = " & lcComandaCanc, "GERAL", Guid.NewGuid(), False, True)
 
                 If RsComanda.EOF = False Then
                     ' The history entry is written before the deletes, and only when the tab has
                     ' items.
-                    GravaHistoricoCancelamento(pbComandaCanc, 0)
+                    GravaHistoricoCancelamento(lcComandaCanc, 0)
                     While RsComanda.EOF = False
                         ExecuteService("Delete from ComandaItemObservacao Where ControleComanda = " & RsComanda.Fields("Controle"), "GERAL", Guid.NewGuid(), False, True)
                         RsComanda.MoveNext()
                     End While
-                    ExecuteService("Delete from Comanda Where Comanda = " & pbComandaCanc, "GERAL", Guid.NewGuid(), False, True)
+                    ExecuteService("Delete from Comanda Where Comanda = " & lcComandaCanc, "GERAL", Guid.NewGuid(), False, True)
                     ExibeMensagem("Comanda Cancelada!", TipoMensagemMSGBOX.OK, TipoMensagemIconeMSGBOX.Informacao)
                     If glMostrarEstoqueDiario Then
                         CarregarItemCategoriaClick(fCategoria)
