@@ -82,13 +82,13 @@ Partial Public Class PrincipalWindow
             glMesaItens = Mesa
         Else
             If Mesa = "Tele Entrega" Then
-                glMesaItens = -1
+                glMesaItens = Enums.TipoMesa.TeleEntrega
             Else
                 If Mesa = "Vem Buscar" Then
-                    glMesaItens = -2
+                    glMesaItens = Enums.TipoMesa.VemBuscar
                 Else
                     If Mesa = "Site" Then
-                        glMesaItens = -3
+                        glMesaItens = Enums.TipoMesa.Site
                     Else
                         If Mesa = "Transferências entre Mesas" Then
                             glMesaItens = -4
@@ -99,7 +99,7 @@ Partial Public Class PrincipalWindow
                                 If Mesa = "Mesas" & vbCrLf & "Abertas" Then
                                     glMesaItens = -6
                                 Else
-                                    glMesaItens = 0
+                                    glMesaItens = Enums.TipoMesa.SemMesa
                                 End If
                             End If
                         End If

@@ -19,9 +19,9 @@ Public Class MesaItens
         cmdFechar.Background = pbVetImagensTelaPrincipal(21)
 
         Select Case glMesaItens
-            Case -1 : txtTitulo.Text = "Tele Entrega"
-            Case -2 : txtTitulo.Text = "Vem Buscar"
-            Case 0 : txtTitulo.Text = "Comandas Sem Mesa"
+            Case Enums.TipoMesa.TeleEntrega : txtTitulo.Text = "Tele Entrega"
+            Case Enums.TipoMesa.VemBuscar : txtTitulo.Text = "Vem Buscar"
+            Case Enums.TipoMesa.SemMesa : txtTitulo.Text = "Comandas Sem Mesa"
             Case Else : txtTitulo.Text = "Mesa " & glMesaItens
         End Select
 
@@ -47,9 +47,9 @@ Public Class MesaItens
         lsSQL &= "LEFT JOIN Forcli ON Forcli.Codigo = ISNULL(Tele.Cliente, Buscar.Cliente) "
         lsSQL &= pbSqlJoinAdicionais
         Select Case glMesaItens
-            Case -1
+            Case Enums.TipoMesa.TeleEntrega
                 lsSQL &= "WHERE Tele.Controle IS NOT NULL AND NOT " & lsSite & " AND NOT " & lsRetirar & " "
-            Case -2
+            Case Enums.TipoMesa.VemBuscar
                 lsSQL &= "WHERE Buscar.Controle IS NOT NULL OR (Tele.Controle IS NOT NULL AND NOT " & lsSite & " AND " & lsRetirar & ") "
             Case Else
                 lsSQL &= "WHERE Tele.Controle IS NULL AND Buscar.Controle IS NULL AND Comanda.Mesa = " & ValorSQL(glMesaItens, Recordset.TP.Numerico) & " "
@@ -63,9 +63,9 @@ Public Class MesaItens
 
     Private Sub ComandaButton_Click(sender As Object, e As RoutedEventArgs)
         ' Only delivery and pickup orders have a status to change.
-        If glMesaItens <> -1 And glMesaItens <> -2 Then Exit Sub
+        If glMesaItens <> Enums.TipoMesa.TeleEntrega And glMesaItens <> Enums.TipoMesa.VemBuscar Then Exit Sub
 
-        Dim lFrmStatus As New FrmStatusEntrega(sender.DataContext("Comanda"), If(glMesaItens = -1, TipoComanda.TeleEntrega, TipoComanda.VemBuscar))
+        Dim lFrmStatus As New FrmStatusEntrega(sender.DataContext("Comanda"), If(glMesaItens = Enums.TipoMesa.TeleEntrega, TipoComanda.TeleEntrega, TipoComanda.VemBuscar))
         lFrmStatus.ShowDialog()
 
         CarregaDados()

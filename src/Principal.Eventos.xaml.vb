@@ -595,7 +595,7 @@ Trata_Erro:
 
     Sub AbrirPedidosSiteAguardandoAprovacao()
 
-        glMesaItens = -3 'Pedidos do Site aguardando aprovação
+        glMesaItens = Enums.TipoMesa.Site 'Pedidos do Site aguardando aprovação
         AbrirTelaMesaItens(Me)
 
     End Sub
