@@ -183,8 +183,7 @@ Partial Public Class PrincipalWindow
     End Sub
 
     Public Sub CarregaEstiloListBoxItens_Mesas()
-        Dim fUrlStyles As Style = Me.Resources("Mesas")
-        ListBoxItens.Style = fUrlStyles
+        ListBoxItens.Style = Me.Resources("Mesas")
     End Sub
 
     Public Sub AjustaResolucao()

@@ -79,8 +79,7 @@ Partial Public Class PrincipalWindow
                             ' warns with 1.
                             If dtDisponivel.Fields("Disponivel") - fator > 1 Then
                             Else
-                                Dim menos1 = dtDisponivel.Fields("Disponivel") - fator
-                                ExibeMensagem("Atenção! Estoque disponível: " & menos1, DialogTypes.TipoMensagemMSGBOX.OK, DialogTypes.TipoMensagemIconeMSGBOX.Alerta)
+                                ExibeMensagem("Atenção! Estoque disponível: " & (dtDisponivel.Fields("Disponivel") - fator), DialogTypes.TipoMensagemMSGBOX.OK, DialogTypes.TipoMensagemIconeMSGBOX.Alerta)
                             End If
                         End If
                     End If
