@@ -471,7 +471,7 @@ Trata_Erro:
 
     Private Sub TxtProdutoBarra_TextChanged(sender As Object, e As System.Windows.Controls.TextChangedEventArgs) Handles txtProdutoBarra.TextChanged
         ' Mirrors the typed or scanned code into the outlined label.
-        textoBarra.Text = txtProdutoBarra.Text.ToString
+        textoBarra.Text = txtProdutoBarra.Text
     End Sub
 
 
