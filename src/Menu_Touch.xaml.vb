@@ -652,7 +652,7 @@ Trata_Erro:
     ''' only the current level, so buttons in later sibling branches are painted too. Each Button
     ''' found must contain an element with the given name.
     ''' </summary>
-    Private Sub SearchVisualTree(ByVal targetElement As DependencyObject, ByVal byBottonName As String)
+    Private Sub SearchVisualTree(ByVal targetElement As DependencyObject, ByVal byBorderName As String)
 
         Dim count = VisualTreeHelper.GetChildrenCount(targetElement)
 
@@ -666,7 +666,7 @@ Trata_Erro:
 
                 Dim targetButton = CType(targetVisual, Button)
 
-                Dim targetBorder = targetButton.FindName(byBottonName)
+                Dim targetBorder = targetButton.FindName(byBorderName)
 
                 targetBorder.Background = glFontFillColor
 
@@ -674,7 +674,7 @@ Trata_Erro:
 
             End If
 
-            SearchVisualTree(targetVisual, byBottonName)
+            SearchVisualTree(targetVisual, byBorderName)
 
         Next
 
