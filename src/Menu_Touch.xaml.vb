@@ -82,13 +82,13 @@ Partial Public Class PrincipalWindow
             glMesaItens = Mesa
         Else
             If Mesa = "Tele Entrega" Then
-                glMesaItens = -1
+                glMesaItens = Enums.TipoMesa.TeleEntrega
             Else
                 If Mesa = "Vem Buscar" Then
-                    glMesaItens = -2
+                    glMesaItens = Enums.TipoMesa.VemBuscar
                 Else
                     If Mesa = "Site" Then
-                        glMesaItens = -3
+                        glMesaItens = Enums.TipoMesa.Site
                     Else
                         If Mesa = "Transferências entre Mesas" Then
                             glMesaItens = -4
@@ -99,7 +99,7 @@ Partial Public Class PrincipalWindow
                                 If Mesa = "Mesas" & vbCrLf & "Abertas" Then
                                     glMesaItens = -6
                                 Else
-                                    glMesaItens = 0
+                                    glMesaItens = Enums.TipoMesa.SemMesa
                                 End If
                             End If
                         End If
@@ -108,7 +108,7 @@ Partial Public Class PrincipalWindow
             End If
         End If
 
-        On Error GoTo L0
+        On Error GoTo Trata_Erro
 
         If Not fToggleButtonMesas Is Nothing Then
             fToggleButtonMesas.Background = Brushes.White
@@ -120,12 +120,12 @@ Partial Public Class PrincipalWindow
 
         fToggleButtonMesas.Background = glFontFillColor
 
-        Dim txtC = CType(fToggleButtonMesas.FindName("txtCabecalhoMesa"), System.Windows.Controls.TextBlock)
-        Dim Mesa1 = CType(fToggleButtonMesas.FindName("txtMesa"), System.Windows.Controls.TextBlock)
+        Dim txtCabecalhoMesa = CType(fToggleButtonMesas.FindName("txtCabecalhoMesa"), System.Windows.Controls.TextBlock)
+        Dim txtMesa = CType(fToggleButtonMesas.FindName("txtMesa"), System.Windows.Controls.TextBlock)
 
         ' This header-plus-number key lets the leave handler keep this button highlighted while
         ' the action below runs.
-        fTxtMesas = txtC.Text & Mesa1.Text
+        fTxtMesas = txtCabecalhoMesa.Text & txtMesa.Text
 
         If glMesaItens = -6 Then
 
@@ -138,22 +138,22 @@ Partial Public Class PrincipalWindow
         Else
             If glMesaItens = -5 Then
 
-                Dim Mesa11 = ExibeMensagemInputBox("Digite o nº da Mesa para imprimir a Conferência:", "")
+                Dim lcMesaConferencia = ExibeMensagemInputBox("Digite o nº da Mesa para imprimir a Conferência:", "")
 
                 ' In VB a string compared with Nothing is also equal for "", so a blank or
                 ' cancelled entry leaves here.
-                If Mesa11 = Nothing Then
+                If lcMesaConferencia = Nothing Then
                     Exit Sub
                 End If
 
-                If Mesa11.Length = 0 Then
+                If lcMesaConferencia.Length = 0 Then
                     Exit Sub
                 End If
 
                 ' The input is accepted only when SoNumeros returns a non-empty result as long as
                 ' the input itself. For example, "12" passes and "12a" does not.
-                If glCommander.SoNumeros(Mesa11, "").Length = Mesa11.Length And glCommander.SoNumeros(Mesa11, "").Length > 0 Then
-                    Call Imprimir_Gerencial_Conferencia_Comanda_Mesa(glTerminal, Mesa11, 0)
+                If glCommander.SoNumeros(lcMesaConferencia, "").Length = lcMesaConferencia.Length And glCommander.SoNumeros(lcMesaConferencia, "").Length > 0 Then
+                    Call Imprimir_Gerencial_Conferencia_Comanda_Mesa(glTerminal, lcMesaConferencia, 0)
                 Else
                     ExibeMensagem("Mesa inválida!", TipoMensagemMSGBOX.OK, TipoMensagemIconeMSGBOX.Alerta)
                 End If
@@ -184,7 +184,7 @@ Partial Public Class PrincipalWindow
 
         Exit Sub
 
-L0:
+Trata_Erro:
 
         MsgBox("Função MesasButton_Click" & vbCrLf & _
                        "Erro: " & Err.Number & vbCrLf & Err.Description, MsgBoxStyle.Critical, "Erro")
@@ -403,13 +403,13 @@ L0:
 
         Dim RsComanda As New Recordset
 
-        Dim pbComandaCanc = ExibeMensagemInputBox("Digite o nº da Comanda a ser CANCELADA:", "")
+        Dim lcComandaCanc = ExibeMensagemInputBox("Digite o nº da Comanda a ser CANCELADA:", "")
 
-        If pbComandaCanc = Nothing Or pbComandaCanc.Length = 0 Then Exit Sub
+        If lcComandaCanc = Nothing Or lcComandaCanc.Length = 0 Then Exit Sub
 
-        If glCommander.SoNumeros(pbComandaCanc, "").Length = pbComandaCanc.Length And glCommander.SoNumeros(pbComandaCanc, "").Length > 0 Then
+        If glCommander.SoNumeros(lcComandaCanc, "").Length = lcComandaCanc.Length And glCommander.SoNumeros(lcComandaCanc, "").Length > 0 Then
 
-            If ExibeMensagem("Todos os ítens da Comanda (" & pbComandaCanc & ") serão cancelados!" & vbCrLf & vbCrLf & "Confirma?", TipoMensagemMSGBOX.SimNao, TipoMensagemIconeMSGBOX.Alerta) = True Then
+            If ExibeMensagem("Todos os ítens da Comanda (" & lcComandaCanc & ") serão cancelados!" & vbCrLf & vbCrLf & "Confirma?", TipoMensagemMSGBOX.SimNao, TipoMensagemIconeMSGBOX.Alerta) = True Then
 
                 If glExigirSenha Then
 
@@ -417,7 +417,7 @@ L0:
 
                     FormSenha.pbCaption = "Senha para Cancelamento da Comanda"
                     FormSenha.pbOperacao = "CANCELAR ITEM"
-                    FormSenha.pbOBSLog = "Cancelamento da comanda " & pbComandaCanc
+                    FormSenha.pbOBSLog = "Cancelamento da comanda " & lcComandaCanc
 
                     FormSenha.ShowDialog()
 
@@ -433,25 +433,25 @@ L0:
 
                 ' Printing to the sectors runs before the rows are deleted.
                 If glImprimirCancelamentos Then
-                    Imprimir_Cancelamento_Setor(0, pbComandaCanc)
+                    Imprimir_Cancelamento_Setor(0, lcComandaCanc)
                 End If
 
                 ' The rows are loaded before any delete so each item's Controle is still there to
                 ' remove its observations. Observations go first, then the tab's item rows.
-                RsComanda.OpenService("Select * from Comanda where Comanda = " & pbComandaCanc, "Comanda", "GERAL", False, True, 0)
+                RsComanda.OpenService("Select * from Comanda where Comanda = " & lcComandaCanc, "Comanda", "GERAL", False, True, 0)
 
                 ' The client link on the tab record is cleared even when the tab has no items.
-                ExecuteService("UPDATE ComandaCadastro SET Cliente = 0 WHERE Codigo = " & pbComandaCanc, "GERAL", Guid.NewGuid(), False, True)
+                ExecuteService("UPDATE ComandaCadastro SET Cliente = 0 WHERE Codigo = " & lcComandaCanc, "GERAL", Guid.NewGuid(), False, True)
 
                 If RsComanda.EOF = False Then
                     ' The history entry is written before the deletes, and only when the tab has
                     ' items.
-                    GravaHistoricoCancelamento(pbComandaCanc, 0)
+                    GravaHistoricoCancelamento(lcComandaCanc, 0)
                     While RsComanda.EOF = False
                         ExecuteService("Delete from ComandaItemObservacao Where ControleComanda = " & RsComanda.Fields("Controle"), "GERAL", Guid.NewGuid(), False, True)
                         RsComanda.MoveNext()
                     End While
-                    ExecuteService("Delete from Comanda Where Comanda = " & pbComandaCanc, "GERAL", Guid.NewGuid(), False, True)
+                    ExecuteService("Delete from Comanda Where Comanda = " & lcComandaCanc, "GERAL", Guid.NewGuid(), False, True)
                     ExibeMensagem("Comanda Cancelada!", TipoMensagemMSGBOX.OK, TipoMensagemIconeMSGBOX.Informacao)
                     If glMostrarEstoqueDiario Then
                         CarregarItemCategoriaClick(fCategoria)
@@ -624,10 +624,10 @@ L0:
 
         Dim tb = CType(sender, System.Windows.Controls.Border)
 
-        Dim txtC = CType(tb.FindName("txtCabecalhoMesa"), System.Windows.Controls.TextBlock)
-        Dim Mesa1 = CType(tb.FindName("txtMesa"), System.Windows.Controls.TextBlock)
+        Dim txtCabecalhoMesa = CType(tb.FindName("txtCabecalhoMesa"), System.Windows.Controls.TextBlock)
+        Dim txtMesa = CType(tb.FindName("txtMesa"), System.Windows.Controls.TextBlock)
 
-        Dim NumeroMesa = txtC.Text & Mesa1.Text
+        Dim NumeroMesa = txtCabecalhoMesa.Text & txtMesa.Text
 
         If fToggleButtonMesas Is Nothing Then
 
@@ -652,7 +652,7 @@ L0:
     ''' only the current level, so buttons in later sibling branches are painted too. Each Button
     ''' found must contain an element with the given name.
     ''' </summary>
-    Private Sub SearchVisualTree(ByVal targetElement As DependencyObject, ByVal byBottonName As String)
+    Private Sub SearchVisualTree(ByVal targetElement As DependencyObject, ByVal byBorderName As String)
 
         Dim count = VisualTreeHelper.GetChildrenCount(targetElement)
 
@@ -666,7 +666,7 @@ L0:
 
                 Dim targetButton = CType(targetVisual, Button)
 
-                Dim targetBorder = targetButton.FindName(byBottonName)
+                Dim targetBorder = targetButton.FindName(byBorderName)
 
                 targetBorder.Background = glFontFillColor
 
@@ -674,7 +674,7 @@ L0:
 
             End If
 
-            SearchVisualTree(targetVisual, byBottonName)
+            SearchVisualTree(targetVisual, byBorderName)
 
         Next
 
@@ -702,11 +702,11 @@ L0:
 
                     ' i follows the DataView position, so this assumes Items is in the same order
                     ' as the DataView.
-                    Dim TmrTrocaCor As DataRowView = ListBoxComandaItens.Items.GetItemAt(i)
+                    Dim loItem As DataRowView = ListBoxComandaItens.Items.GetItemAt(i)
 
                     ' ContainerFromItem returns Nothing for items whose container has not been
                     ' generated; such an item is not highlighted.
-                    Dim ctnr As ListBoxItem = CType(ListBoxComandaItens.ItemContainerGenerator.ContainerFromItem(TmrTrocaCor), ListBoxItem)
+                    Dim ctnr As ListBoxItem = CType(ListBoxComandaItens.ItemContainerGenerator.ContainerFromItem(loItem), ListBoxItem)
 
                     If ctnr IsNot Nothing Then SearchVisualTree(ctnr, "bckBtnItemComanda")
 
