@@ -29,7 +29,7 @@ Public Class ItensAdicionaisPedido
 
     End Sub
 
-    Private Sub CmdCancelar_Click(sender As Object, e As RoutedEventArgs) Handles cmdFechar.Click
+    Private Sub CmdFechar_Click(sender As Object, e As RoutedEventArgs) Handles cmdFechar.Click
         Me.Close()
     End Sub
 

@@ -192,7 +192,7 @@ Partial Public Class ItensAdicionaisSabores
     End Sub
 
 
-    Private Sub CmdCancelar_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles cmdOK.Click
+    Private Sub CmdOK_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles cmdOK.Click
         BotaoOK()
     End Sub
 

@@ -42,7 +42,7 @@ Public Class MessageInputDialog
         Me.DialogResult = False
     End Sub
 
-    Private Sub MensagemINPUTBOX_KeyDown(sender As Object, e As KeyEventArgs) Handles TextBox1.KeyDown
+    Private Sub TextBox1_KeyDown(sender As Object, e As KeyEventArgs) Handles TextBox1.KeyDown
         fString = fString & Str(e.Key)
 
         If e.Key = Key.Enter Then
