@@ -504,25 +504,25 @@ Partial Public Class ItensAdicionaisSabores
         ' character.
         ltblAuxiliar.OpenService(fSqlCalcularTotal.Replace("and TouchObservacao.Acao = 0", "").Replace("and TouchObservacao.Acao = 1", "").Replace("and isnull(TouchObservacao.Tipo, 0) = 0 and isnull(ComandaItemObservacao.ObservacaoCodigo,0) <> 0", "").Replace("and isnull(TouchObservacao.Tipo, 0) = 1 and Isnull(ComandaItemObservacao.Qtde, 0) > 0", ""), "Comanda", "GERAL", False, True, 0)
 
-        Dim fValorTotal As Decimal
+        Dim lValorTotal As Decimal
 
         If ltblAuxiliar.EOF = False Then
 
 
-            fValorTotal = 0
+            lValorTotal = 0
             While ltblAuxiliar.EOF = False
                 ' A row counts when it is recorded or has a quantity. Its share is item
                 ' quantity x option price x option quantity. Example: Quantidade 2, Valor
                 ' 3.50, Qtde 1 gives 7.00. A recorded row with Qtde 0 adds nothing.
                 If ltblAuxiliar.Fields("TemAdicional") = 1 Or ltblAuxiliar.Fields("Qtde") > 0 Then
-                    fValorTotal += (ltblAuxiliar.Fields("Quantidade") * ltblAuxiliar.Fields("Valor")) * ltblAuxiliar.Fields("Qtde")
+                    lValorTotal += (ltblAuxiliar.Fields("Quantidade") * ltblAuxiliar.Fields("Valor")) * ltblAuxiliar.Fields("Qtde")
                 End If
                 ltblAuxiliar.MoveNext()
             End While
 
             ' The item's own value, set by the caller just before this call, is added once.
             ' Example: 2 x 20.00 = 40.00 plus 7.00 of options gives 47.00.
-            fValorTotal += fValorDoItem
+            lValorTotal += fValorDoItem
             ltblAuxiliar.MoveFirst()
 
             AtualizaTamanho()
@@ -530,7 +530,7 @@ Partial Public Class ItensAdicionaisSabores
 
         ' With no rows the total keeps the Decimal default of 0, without the item value, and
         ' the size box is not refreshed.
-        txtValorTotal.Text = "Total: R$ " & Format(fValorTotal, "#,###,##0.00##")
+        txtValorTotal.Text = "Total: R$ " & Format(lValorTotal, "#,###,##0.00##")
 
     End Sub
 
@@ -674,23 +674,23 @@ Partial Public Class ItensAdicionaisSabores
         End If
 
         Dim dockpnl As DockPanel = Return_Parent_DockPanel_SenderIsButton(byObjeto)
-        Dim txtQtdeSabor As TextBox = dockpnl.FindName("txtQtdeAdicionalII")
+        Dim txtQtdeAdicionalII As TextBox = dockpnl.FindName("txtQtdeAdicionalII")
 
         ' Both counters move together, so the add limit for a category also counts Adicionais
         ' II quantities.
         If byAcao = 0 Then
             'Remoção
-            dcm = CDec(txtQtdeSabor.Text) - 1
+            dcm = CDec(txtQtdeAdicionalII.Text) - 1
             fQtdeAdicionalII -= 1
             fQtdeMaxAdicionarObs -= 1
         Else
             'Inclusão
-            dcm = CDec(txtQtdeSabor.Text) + 1
+            dcm = CDec(txtQtdeAdicionalII.Text) + 1
             fQtdeAdicionalII += 1
             fQtdeMaxAdicionarObs += 1
         End If
 
-        txtQtdeSabor.Text = Convert.ToInt32(dcm)
+        txtQtdeAdicionalII.Text = Convert.ToInt32(dcm)
 
         If dcm <= 0 Then
             'Remove
@@ -746,21 +746,21 @@ Partial Public Class ItensAdicionaisSabores
                         ExibeMensagem("Adicionais do item:" & vbNewLine & vbNewLine & "Permitido Adicionar no Máximo " & glMaxAdicionarObsAUX, DialogTypes.TipoMensagemMSGBOX.OK, DialogTypes.TipoMensagemIconeMSGBOX.Informacao)
                         For Each lcontrole As Object In lControlesAdicionar.GetChildren(byObjeto, 1)
                             If TypeOf lcontrole Is System.Windows.Controls.CheckBox Then
-                                Dim ltxtbx As System.Windows.Controls.CheckBox
-                                ltxtbx = lcontrole
+                                Dim lchkbx As System.Windows.Controls.CheckBox
+                                lchkbx = lcontrole
                                 ' Setting IsChecked locally replaces the checkbox's OneWay
                                 ' binding. The box keeps this value until the list is
                                 ' reloaded.
-                                If ltxtbx.Name = "chkAdicional" Then ltxtbx.IsChecked = False
+                                If lchkbx.Name = "chkAdicional" Then lchkbx.IsChecked = False
                             End If
                         Next
                         Exit Sub
                     Else
                         For Each lcontrole As Object In lControlesAdicionar.GetChildren(byObjeto, 1)
                             If TypeOf lcontrole Is System.Windows.Controls.CheckBox Then
-                                Dim ltxtbx As System.Windows.Controls.CheckBox
-                                ltxtbx = lcontrole
-                                If ltxtbx.Name = "chkAdicional" Then ltxtbx.IsChecked = True
+                                Dim lchkbx As System.Windows.Controls.CheckBox
+                                lchkbx = lcontrole
+                                If lchkbx.Name = "chkAdicional" Then lchkbx.IsChecked = True
                             End If
                         Next
                     End If
@@ -776,9 +776,9 @@ Partial Public Class ItensAdicionaisSabores
                         Dim lControlesAdicionar As New Classes.ChildControls
                         For Each lcontrole As Object In lControlesAdicionar.GetChildren(byObjeto, 1)
                             If TypeOf lcontrole Is System.Windows.Controls.CheckBox Then
-                                Dim ltxtbx As System.Windows.Controls.CheckBox
-                                ltxtbx = lcontrole
-                                If ltxtbx.Name = "chkAdicional" Then ltxtbx.IsChecked = False
+                                Dim lchkbx As System.Windows.Controls.CheckBox
+                                lchkbx = lcontrole
+                                If lchkbx.Name = "chkAdicional" Then lchkbx.IsChecked = False
                             End If
                         Next
                         Exit Sub
@@ -813,9 +813,9 @@ Partial Public Class ItensAdicionaisSabores
             Dim lControlesAdicionar As New Classes.ChildControls
             For Each lcontrole As Object In lControlesAdicionar.GetChildren(byObjeto, 1)
                 If TypeOf lcontrole Is System.Windows.Controls.CheckBox Then
-                    Dim ltxtbx As System.Windows.Controls.CheckBox
-                    ltxtbx = lcontrole
-                    If ltxtbx.Name = "chkAdicional" Then ltxtbx.IsChecked = False
+                    Dim lchkbx As System.Windows.Controls.CheckBox
+                    lchkbx = lcontrole
+                    If lchkbx.Name = "chkAdicional" Then lchkbx.IsChecked = False
                 End If
             Next
             lAdicional.Background = Brushes.Transparent
