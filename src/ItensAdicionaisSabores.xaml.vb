@@ -1315,8 +1315,8 @@ Err_Handler:
             If lQtde <= 1 Then
                 CarregaSabores(False)
             Else
-                fTblListViewSabores.DataTable.Rows(fPositionSabores)("Qtde") = IIf(lQtde > 0, CInt(lQtde - 1), lQtde)
-                ListBoxSabores.Items.GetItemAt(fPositionSabores)("Qtde") = IIf(lQtde > 0, CInt(lQtde - 1), lQtde)
+                fTblListViewSabores.DataTable.Rows(fPositionSabores)("Qtde") = IIf(lQtde > 0, lQtde - 1, lQtde)
+                ListBoxSabores.Items.GetItemAt(fPositionSabores)("Qtde") = IIf(lQtde > 0, lQtde - 1, lQtde)
                 CalcularValorTotal()
 
                 Dim btnAux As Button
@@ -1450,7 +1450,7 @@ Err_Handler:
                 CarregaAdicionaisII(False)
             Else
 
-                ListBoxAdicionais2.Items.GetItemAt(fPositionAdicionalII)("Qtde") = IIf(lQtde > 0, CInt(lQtde - 1), lQtde)
+                ListBoxAdicionais2.Items.GetItemAt(fPositionAdicionalII)("Qtde") = IIf(lQtde > 0, lQtde - 1, lQtde)
 
                 CalcularValorTotal()
 

@@ -79,7 +79,7 @@ Public Class ProdutoBalancaBaixa
             If byApagar = True Then
                 txtNumero.Text = ""
             Else
-                txtNumero.Text = txtNumero.Text & CDbl(byNumero)
+                txtNumero.Text = txtNumero.Text & byNumero
             End If
         End If
     End Sub
