@@ -103,22 +103,22 @@ Public Class ProdutoBalanca
 
 
     Private Sub Window_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
-        cmdNum0.Background = pbVetImagensTelaPrincipal(3)
-        cmdNum1.Background = pbVetImagensTelaPrincipal(4)
-        cmdNum2.Background = pbVetImagensTelaPrincipal(5)
-        cmdNum3.Background = pbVetImagensTelaPrincipal(6)
-        cmdNum4.Background = pbVetImagensTelaPrincipal(7)
-        cmdNum5.Background = pbVetImagensTelaPrincipal(8)
-        cmdNum6.Background = pbVetImagensTelaPrincipal(9)
-        cmdNum7.Background = pbVetImagensTelaPrincipal(10)
-        cmdNum8.Background = pbVetImagensTelaPrincipal(11)
-        cmdNum9.Background = pbVetImagensTelaPrincipal(12)
-        cmdNumX60.Background = pbVetImagensTelaPrincipal(38)
-        cmdNumVirgula.Background = pbVetImagensTelaPrincipal(37)
+        cmdNum0.Background = pbVetImagensTelaPrincipal(ObjBotoesVetImagens.BtPrincipalNum0)
+        cmdNum1.Background = pbVetImagensTelaPrincipal(ObjBotoesVetImagens.BtPrincipalNum1)
+        cmdNum2.Background = pbVetImagensTelaPrincipal(ObjBotoesVetImagens.BtPrincipalNum2)
+        cmdNum3.Background = pbVetImagensTelaPrincipal(ObjBotoesVetImagens.BtPrincipalNum3)
+        cmdNum4.Background = pbVetImagensTelaPrincipal(ObjBotoesVetImagens.BtPrincipalNum4)
+        cmdNum5.Background = pbVetImagensTelaPrincipal(ObjBotoesVetImagens.BtPrincipalNum5)
+        cmdNum6.Background = pbVetImagensTelaPrincipal(ObjBotoesVetImagens.BtPrincipalNum6)
+        cmdNum7.Background = pbVetImagensTelaPrincipal(ObjBotoesVetImagens.BtPrincipalNum7)
+        cmdNum8.Background = pbVetImagensTelaPrincipal(ObjBotoesVetImagens.BtPrincipalNum8)
+        cmdNum9.Background = pbVetImagensTelaPrincipal(ObjBotoesVetImagens.BtPrincipalNum9)
+        cmdNumX60.Background = pbVetImagensTelaPrincipal(ObjBotoesVetImagens.BtPrincipalNumX60)
+        cmdNumVirgula.Background = pbVetImagensTelaPrincipal(ObjBotoesVetImagens.BtPrincipalBtNumVirgula)
 
-        cmdCancelar.Background = pbVetImagensTelaPrincipal(19)
-        cmdOK.Background = pbVetImagensTelaPrincipal(18)
-        Window.Background = pbVetImagensTelaPrincipal(39)
+        cmdCancelar.Background = pbVetImagensTelaPrincipal(ObjBotoesVetImagens.BtPrincipalCancelaPeso)
+        cmdOK.Background = pbVetImagensTelaPrincipal(ObjBotoesVetImagens.BtPrincipalBtOK)
+        Window.Background = pbVetImagensTelaPrincipal(ObjBotoesVetImagens.BtPrincipalFundoTela)
 
         pbFormPrincipal.AplicaEstiloFonteOutlined(txtNumeroOutLine)
 
