@@ -135,8 +135,8 @@ Partial Public Class FrmCliente
             ' A failure to start the on-screen keyboard is ignored, and fOSK is still set to True.
             On Error Resume Next
             Call Process.Start("osk.exe")
-            ' From here on, errors go to the message at L0.
-            On Error GoTo L0
+            ' From here on, errors go to the message at Erro.
+            On Error GoTo Erro
 
             fOSK = True
         End If
@@ -145,7 +145,7 @@ Partial Public Class FrmCliente
 
         Exit Sub
 
-L0:
+Erro:
         Call MsgBox("Função AbrirTecladoVirtual" & vbNewLine & _
                     "Erro: " & Err().Number & vbNewLine & _
                     Err().Description, MsgBoxStyle.Critical, "Erro")
