@@ -427,16 +427,16 @@ Partial Public Class FrmCliente
 
                     ' One ticket number is fetched. It goes into pbComanda and into either the
                     ' pickup or the delivery global, depending on pbVemBuscar.
-                    Dim pbComandaHold As Double = BuscaProximaComandaTeleEntrega()
+                    Dim lComanda As Double = BuscaProximaComandaTeleEntrega()
 
                     pbClienteComandaTeleEntregaVemBuscar = txtCodigo.Text
                     If pbVemBuscar Then
-                        pbComandaVemBuscar = pbComandaHold
+                        pbComandaVemBuscar = lComanda
                     Else
-                        pbComandaTeleEntrega = pbComandaHold
+                        pbComandaTeleEntrega = lComanda
                     End If
                     pbNomeVemBuscarTeleEntrega = txtNome.Text
-                    pbComanda = pbComandaHold
+                    pbComanda = lComanda
                     pbMesa = 0
 
                     ' The combo items hold the address codes, so the selected item is the code
@@ -473,7 +473,7 @@ Partial Public Class FrmCliente
         Dim Rst As Recordset
         Dim rstObs As Recordset
         Dim i As Integer
-        Dim valor As Double
+        Dim lControleItem As Double
         Dim sql As String
 
         Rst = New Recordset
@@ -507,7 +507,7 @@ Partial Public Class FrmCliente
 
                 ' The returned value is used below as the new item's Controle when linking its
                 ' notes.
-                valor = Service.ExecuteServiceID(String.Format("INSERT INTO Comanda {0}", Rst.Insert(False)), "GERAL", Guid.NewGuid, False, True)
+                lControleItem = Service.ExecuteServiceID(String.Format("INSERT INTO Comanda {0}", Rst.Insert(False)), "GERAL", Guid.NewGuid, False, True)
 
                 '*************************************
                 'pegando itens das observações
@@ -522,7 +522,7 @@ Partial Public Class FrmCliente
                     ' Rst is reused for every note, so it is cleared each time.
                     Rst.Clear()
                     Rst.Add("Controle", "@Controle", Recordset.TP.Expressao)
-                    Rst.Add("ControleComanda", valor, Recordset.TP.Valor)
+                    Rst.Add("ControleComanda", lControleItem, Recordset.TP.Valor)
                     Rst.Add("ObservacaoCodigo", rstObs.Fields("ObservacaoCodigo"), Recordset.TP.Valor)
                     Rst.Add("ValorSomSub", rstObs.Fields("ValorSomSub"), Recordset.TP.Valor)
                     Rst.Add("Tipo", rstObs.Fields("Tipo"), Recordset.TP.Valor)
@@ -578,10 +578,10 @@ Partial Public Class FrmCliente
     End Sub
 
     Private Sub TxtCodigo_LostFocus(sender As Object, e As EventArgs)
-        Dim pbSemDocumento As Boolean
+        Dim lNovo As Boolean
 
         ' The result is not used here.
-        Call ProcuraDocumento(pbSemDocumento)
+        Call ProcuraDocumento(lNovo)
     End Sub
 
 End Class

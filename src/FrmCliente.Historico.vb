@@ -352,18 +352,18 @@ Partial Class FrmCliente
     End Sub
 
     Private Sub CmdAdicionarEndereco_Click(sender As Object, e As EventArgs)
-        Dim act As New FrmEndereco
+        Dim lFrmEndereco As New FrmEndereco
 
-        act.pbDocumento = txtDocumento.Text
+        lFrmEndereco.pbDocumento = txtDocumento.Text
         ' The document type is read from the first character of the combo text, so every item must
         ' start with a digit.
-        act.pbTipoDocumento = CInt(Microsoft.VisualBasic.Left(cmbTipoDocumento.Text, 1))
-        act.pbForcliCodigo = txtCodigo.Text
-        act.pbTipo = "N"
-        act.pbCep = txtCEP.Text
-        act.pbFone = txtFone.Text
+        lFrmEndereco.pbTipoDocumento = CInt(Microsoft.VisualBasic.Left(cmbTipoDocumento.Text, 1))
+        lFrmEndereco.pbForcliCodigo = txtCodigo.Text
+        lFrmEndereco.pbTipo = "N"
+        lFrmEndereco.pbCep = txtCEP.Text
+        lFrmEndereco.pbFone = txtFone.Text
 
-        act.ShowDialog()
+        lFrmEndereco.ShowDialog()
 
         ' MostraDados refills the combos, so the selection is set after it; here the last entry is
         ' chosen.
@@ -405,16 +405,16 @@ Partial Class FrmCliente
         End If
         ' Saved before the dialog because MostraDados refills the combos.
         Dim idx As Integer = cmbEndereco.SelectedIndex
-        Dim act As New FrmEndereco
-        act.pbDocumento = txtDocumento.Text
-        act.pbTipoDocumento = CInt(Microsoft.VisualBasic.Left(cmbTipoDocumento.Text, 1))
-        act.pbForcliCodigo = txtCodigo.Text
-        act.pbTipo = "A"
-        act.pbCep = txtCEP.Text
-        act.pbFone = txtFone.Text
-        act.pbCodigoEndereco = cmbEnderecoEntregaCODIGO.Items(cmbEnderecoEntregaCODIGO.SelectedIndex)
+        Dim lFrmEndereco As New FrmEndereco
+        lFrmEndereco.pbDocumento = txtDocumento.Text
+        lFrmEndereco.pbTipoDocumento = CInt(Microsoft.VisualBasic.Left(cmbTipoDocumento.Text, 1))
+        lFrmEndereco.pbForcliCodigo = txtCodigo.Text
+        lFrmEndereco.pbTipo = "A"
+        lFrmEndereco.pbCep = txtCEP.Text
+        lFrmEndereco.pbFone = txtFone.Text
+        lFrmEndereco.pbCodigoEndereco = cmbEnderecoEntregaCODIGO.Items(cmbEnderecoEntregaCODIGO.SelectedIndex)
 
-        act.ShowDialog()
+        lFrmEndereco.ShowDialog()
 
         MostraDados()
         cmbEndereco.SelectedIndex = idx
