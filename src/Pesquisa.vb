@@ -52,10 +52,10 @@ Public Class Pesquisa
         frmPesquisaClasse.Text1.Text = ""
         glPesquisarPor = ""
 
-        Dim FNumT As String
-        FNumT = PegaEntradaPadraoService("LISTAPESQUISA" & byNomeLista & Format(glCodigoOperador, "0000"))
-        If FNumT <> "" Then
-            byNomeLista = FNumT
+        Dim mNomeLista As String
+        mNomeLista = PegaEntradaPadraoService("LISTAPESQUISA" & byNomeLista & Format(glCodigoOperador, "0000"))
+        If mNomeLista <> "" Then
+            byNomeLista = mNomeLista
         End If
 
         glLike = glListaPesquisaLikeAtivo
