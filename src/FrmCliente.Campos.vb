@@ -333,7 +333,7 @@ Partial Public Class FrmCliente
         rstPermissao = New Recordset
         rstSeq = New Recordset
 
-        If KeyCode = 112 Then
+        If KeyCode = Keys.F1 Then
             frmTeclasAtalhoClasse = New FrmTeclasAtalho
             frmTeclasAtalhoClasse.pbNomeTela = Me.Name
             frmTeclasAtalhoClasse.ShowDialog()
@@ -383,7 +383,7 @@ Partial Public Class FrmCliente
         End If
 
         ' Esc while editing discards changes and locks the fields. Otherwise it closes the form.
-        If KeyCode = 27 Then
+        If KeyCode = Keys.Escape Then
             If gbDados.Enabled Then
                 fTipo = ""
                 LimpaCampos()
@@ -396,7 +396,7 @@ Partial Public Class FrmCliente
         End If
 
 
-        If KeyCode = 114 Then
+        If KeyCode = Keys.F3 Then
 
             'Se estiver gravando os dados. Grava
             If gbDados.Enabled And fTipo <> "" Then
@@ -541,7 +541,7 @@ Partial Public Class FrmCliente
     ''' </summary>
     Private Sub TxtFone_KeyDown(sender As Object, e As KeyEventArgs)
         If e.KeyCode = Keys.Enter Then
-            ProcessaEvento(114)
+            ProcessaEvento(Keys.F3)
         End If
     End Sub
 

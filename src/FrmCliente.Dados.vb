@@ -282,7 +282,7 @@ Erro:
 
         txtCodigo.ProcuraCadastro()
 
-        ProcessaEvento(114)
+        ProcessaEvento(Keys.F3)
     End Sub
 
     Public Sub AtualizaContatoModoNovo(ByVal byCliente As Double, ByVal byFone As String, Optional ByVal byContato As String = "", Optional ByVal byEmail As String = "")

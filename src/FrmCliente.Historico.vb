@@ -31,7 +31,7 @@ Partial Class FrmCliente
                 txtCodigo.Text = rs.Fields("Codigo")
             Else
                 byNovo = True
-                ProcessaEvento(113)
+                ProcessaEvento(Keys.F2)
                 If Len(glCommander.SoNumeros(DadoFormatado, "")) = 11 Then
                     cmbTipoDocumento.SelectedIndex = 1
                 End If
