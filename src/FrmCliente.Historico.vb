@@ -316,7 +316,7 @@ Partial Class FrmCliente
     End Sub
 
     Private Function CodigoClienteSQL() As String
-        Return CStr(glCommander.SoNumeros(txtCodigo.Text, ""))
+        Return glCommander.SoNumeros(txtCodigo.Text, "")
     End Function
 
     Private Sub Grd_CellPainting(sender As Object, e As DataGridViewCellPaintingEventArgs)

@@ -231,7 +231,7 @@ Public Class FrmStatusEntrega
         liTamanhoGB = rBtnConfirmado.Width + rBtnConfirmado.Padding.Left
 
         gbStatus.Height = CInt(liTamanhoTela)
-        Me.Height = CInt(gbStatus.Height + 50)
+        Me.Height = gbStatus.Height + 50
         gbStatus.Width = CInt(liTamanhoGB)
         Me.Width = gbStatus.Width + 38
 
