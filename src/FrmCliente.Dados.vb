@@ -431,9 +431,7 @@ Erro:
 
             Dim vbRsVinculaCodFone As New Recordset
 
-            Dim vlSql As String = MontaRetornaCodCliFromFone()
-
-            vbRsVinculaCodFone.OpenService(vlSql, "ForCli", "GERAL", False, True, 0)
+            vbRsVinculaCodFone.OpenService(MontaRetornaCodCliFromFone(), "ForCli", "GERAL", False, True, 0)
 
             If Not vbRsVinculaCodFone.EOF Then
                 txtCodigo.Text = vbRsVinculaCodFone.Fields("Codigo")
