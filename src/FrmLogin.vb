@@ -55,7 +55,7 @@ Public Class FrmLogin
         End If
 
         If Debugger.IsAttached Then
-            If fTecla = 123 Then
+            If fTecla = Keys.F12 Then
                 txtOperador.Text = 1
                 txtSenha.Text = "1"
                 Login()
@@ -306,7 +306,7 @@ RetryOSK2:
     End Sub
 
     Private Sub TxtSenha_LostFocus(sender As Object, e As EventArgs) Handles txtSenha.LostFocus
-        If fTecla = 13 Then
+        If fTecla = Keys.Enter Then
             Login()
         End If
     End Sub

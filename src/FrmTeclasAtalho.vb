@@ -60,15 +60,15 @@ Public Class FrmTeclasAtalho
     Private Sub ProcessaEvento(ByVal byNome As String)
         If pbNomeTela = frmClienteClasse.Name Then
             Select Case byNome
-                Case "F2", 113
+                Case "F2", Keys.F2
                     Me.Close()
-                    Call frmClienteClasse.ProcessaEvento(113)
-                Case "F3", 114
+                    Call frmClienteClasse.ProcessaEvento(Keys.F2)
+                Case "F3", Keys.F3
                     Me.Close()
-                    Call frmClienteClasse.ProcessaEvento(114)
-                Case "F5", 116
+                    Call frmClienteClasse.ProcessaEvento(Keys.F3)
+                Case "F5", Keys.F5
                     Me.Close()
-                    Call frmClienteClasse.ProcessaEvento(116)
+                    Call frmClienteClasse.ProcessaEvento(Keys.F5)
             End Select
         End If
     End Sub
