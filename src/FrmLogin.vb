@@ -271,26 +271,26 @@ RetryOSK2:
 
     Private Sub TxtOperador_LostFocus(sender As Object, e As EventArgs) Handles txtOperador.LostFocus
         Dim i As Long
-        Dim minhaVar1 As String
-        Dim minhaVar2 As String
+        Dim lSenha As String
+        Dim lOperador As String
 
         If Len(txtOperador.Text) <> 12 Then
             Exit Sub
         End If
 
-        minhaVar1 = ""
-        minhaVar2 = ""
+        lSenha = ""
+        lOperador = ""
 
         For i = 1 To 6
-            minhaVar1 = minhaVar1 + Mid(txtOperador.Text, (i * 2) - 1, 1)
-            minhaVar2 = minhaVar2 + Mid(txtOperador.Text, i * 2, 1)
+            lSenha = lSenha + Mid(txtOperador.Text, (i * 2) - 1, 1)
+            lOperador = lOperador + Mid(txtOperador.Text, i * 2, 1)
         Next i
 
-        If Not IsNumeric(minhaVar2) Then Exit Sub
-        txtOperador.Text = CInt(minhaVar2)
+        If Not IsNumeric(lOperador) Then Exit Sub
+        txtOperador.Text = CInt(lOperador)
 
-        If IsNumeric(minhaVar1) Then
-            txtSenha.Text = CDbl(minhaVar1)
+        If IsNumeric(lSenha) Then
+            txtSenha.Text = CDbl(lSenha)
         End If
 
         Login()

@@ -128,13 +128,13 @@ L0:
             lbOperador = ""
             lbSenha = ""
             For lnI = 1 To 6
-                lbOperador = lbOperador + Mid(txtOperador.Text, lnI + lnI - 1, 1)
-                lbSenha = lbSenha + Mid(txtOperador.Text, lnI + lnI, 1)
+                lbSenha = lbSenha + Mid(txtOperador.Text, lnI + lnI - 1, 1)
+                lbOperador = lbOperador + Mid(txtOperador.Text, lnI + lnI, 1)
             Next
-            If Not IsNumeric(lbSenha) Then Exit Sub
-            txtOperador.Text = CInt(lbSenha)
-            If IsNumeric(lbOperador) Then
-                txtSenha.Text = CDbl(lbOperador)
+            If Not IsNumeric(lbOperador) Then Exit Sub
+            txtOperador.Text = CInt(lbOperador)
+            If IsNumeric(lbSenha) Then
+                txtSenha.Text = CDbl(lbSenha)
             End If
         End If
 
