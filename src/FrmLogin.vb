@@ -151,13 +151,13 @@ Public Class FrmLogin
         If fUtilizarTecladoVirtual Then
             On Error Resume Next
             Process.Start("osk.exe")
-            On Error GoTo RetryOSK2
+            On Error GoTo Erro
             fOSK = True
         End If
         txtOperador.Focus()
         Exit Sub
 
-RetryOSK2:
+Erro:
         MsgBox("Função AbrirTecladoVirtual" & vbCrLf &
                "Erro: " & Err.Number & vbCrLf & Err.Description,
                vbCritical, "Erro")

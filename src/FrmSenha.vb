@@ -85,7 +85,7 @@ Public Class FrmSenha
     Public Sub AbrirTecladoVirtual()
 
         If fUtilizarTecladoVirtual Then
-            On Error GoTo L0
+            On Error GoTo Erro
             Process.Start("osk.exe")
 
             On Error GoTo 0
@@ -95,7 +95,7 @@ Public Class FrmSenha
 
         txtOperador.Focus()
         Exit Sub
-L0:
+Erro:
         MsgBox("Função AbrirTecladoVirtual" & vbNewLine & "Erro: " & Err.Number & vbNewLine & Err.Description, vbCritical, "Erro")
 
     End Sub
