@@ -108,7 +108,7 @@ Public Class FrmAutoPeso
                     OpenService(vRSComanda, $"SELECT Nome FROM Produto WHERE Codigo = {fProdutosComanda(i)}", "Produto")
                     If Not vRSComanda.EOF Then
                         If fImprimirComandaCodigo > 0 Then
-                            fProdutosComandaNome(i) = Format(CType(fProdutosComanda(i), Int32), StrDup(CType(vMaiorCodigo, Int32), "0")) & " " & Trim(vRSComanda("Nome"))
+                            fProdutosComandaNome(i) = Format(CType(fProdutosComanda(i), Int32), StrDup(vMaiorCodigo, "0")) & " " & Trim(vRSComanda("Nome"))
                         Else
                             fProdutosComandaNome(i) = Trim(vRSComanda("Nome"))
                         End If

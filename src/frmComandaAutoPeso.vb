@@ -47,6 +47,6 @@ Public Class FrmComandaAutoPeso
         Exit Sub
 
 Erro:
-        MsgBox("Função AbrirTecladoVirtual" & vbCrLf & "Erro: " & Err.Number & vbCrLf & Err.Description, CType(vbOKOnly + vbCritical, MsgBoxStyle), "Erro")
+        MsgBox("Função AbrirTecladoVirtual" & vbCrLf & "Erro: " & Err.Number & vbCrLf & Err.Description, vbOKOnly + vbCritical, "Erro")
     End Sub
 End Class
