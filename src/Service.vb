@@ -15,8 +15,6 @@ Module Service
     End Sub
 
     Public Function ExclusaoService(byTabela As String, byWhere As String, Optional ByVal byBase As String = "GERAL") As Boolean
-        Dim blnRetorno As Boolean = True
-
         ' byWhere tem que ficar com a cara de um WHERE. Taí o EXEC do servidor que não me deixa mentir
         ' Não é pra ser AND ou OR. Aqui não é INSERT !
 
@@ -28,7 +26,7 @@ Module Service
             Return False
         End If
 
-        Return blnRetorno
+        Return True
     End Function
 
     Public Function ExecuteService(source As String, database As String, guid As Guid, Optional waitCursor As Boolean = False, Optional ByVal msg As Boolean = True) As Boolean
