@@ -144,8 +144,8 @@ Namespace CompumateServico
         End Sub
         
         ''' <summary>
-        ''' Builds the client from code with no configuration entry. Extensions.vb uses this
-        ''' overload to apply its own timeout and size limits.
+        ''' Builds the client from code with no configuration entry. MyExtensions.vb and
+        ''' Service.vb use this overload to apply their own timeout and size limits.
         ''' </summary>
         Public Sub New(ByVal binding As System.ServiceModel.Channels.Binding, ByVal remoteAddress As System.ServiceModel.EndpointAddress)
             MyBase.New(binding, remoteAddress)
