@@ -55,7 +55,7 @@ Public Class FrmLogin
         End If
 
         If Debugger.IsAttached Then
-            If fTecla = 123 Then
+            If fTecla = Keys.F12 Then
                 txtOperador.Text = 1
                 txtSenha.Text = "1"
                 Login()
@@ -151,13 +151,13 @@ Public Class FrmLogin
         If fUtilizarTecladoVirtual Then
             On Error Resume Next
             Process.Start("osk.exe")
-            On Error GoTo RetryOSK2
+            On Error GoTo Erro
             fOSK = True
         End If
         txtOperador.Focus()
         Exit Sub
 
-RetryOSK2:
+Erro:
         MsgBox("Função AbrirTecladoVirtual" & vbCrLf &
                "Erro: " & Err.Number & vbCrLf & Err.Description,
                vbCritical, "Erro")
@@ -271,26 +271,26 @@ RetryOSK2:
 
     Private Sub TxtOperador_LostFocus(sender As Object, e As EventArgs) Handles txtOperador.LostFocus
         Dim i As Long
-        Dim minhaVar1 As String
-        Dim minhaVar2 As String
+        Dim lSenha As String
+        Dim lOperador As String
 
         If Len(txtOperador.Text) <> 12 Then
             Exit Sub
         End If
 
-        minhaVar1 = ""
-        minhaVar2 = ""
+        lSenha = ""
+        lOperador = ""
 
         For i = 1 To 6
-            minhaVar1 = minhaVar1 + Mid(txtOperador.Text, (i * 2) - 1, 1)
-            minhaVar2 = minhaVar2 + Mid(txtOperador.Text, i * 2, 1)
+            lSenha = lSenha + Mid(txtOperador.Text, (i * 2) - 1, 1)
+            lOperador = lOperador + Mid(txtOperador.Text, i * 2, 1)
         Next i
 
-        If Not IsNumeric(minhaVar2) Then Exit Sub
-        txtOperador.Text = CInt(minhaVar2)
+        If Not IsNumeric(lOperador) Then Exit Sub
+        txtOperador.Text = CInt(lOperador)
 
-        If IsNumeric(minhaVar1) Then
-            txtSenha.Text = CDbl(minhaVar1)
+        If IsNumeric(lSenha) Then
+            txtSenha.Text = CDbl(lSenha)
         End If
 
         Login()
@@ -306,7 +306,7 @@ RetryOSK2:
     End Sub
 
     Private Sub TxtSenha_LostFocus(sender As Object, e As EventArgs) Handles txtSenha.LostFocus
-        If fTecla = 13 Then
+        If fTecla = Keys.Enter Then
             Login()
         End If
     End Sub

@@ -85,7 +85,7 @@ Public Class FrmSenha
     Public Sub AbrirTecladoVirtual()
 
         If fUtilizarTecladoVirtual Then
-            On Error GoTo L0
+            On Error GoTo Erro
             Process.Start("osk.exe")
 
             On Error GoTo 0
@@ -95,7 +95,7 @@ Public Class FrmSenha
 
         txtOperador.Focus()
         Exit Sub
-L0:
+Erro:
         MsgBox("Função AbrirTecladoVirtual" & vbNewLine & "Erro: " & Err.Number & vbNewLine & Err.Description, vbCritical, "Erro")
 
     End Sub
@@ -128,13 +128,13 @@ L0:
             lbOperador = ""
             lbSenha = ""
             For lnI = 1 To 6
-                lbOperador = lbOperador + Mid(txtOperador.Text, lnI + lnI - 1, 1)
-                lbSenha = lbSenha + Mid(txtOperador.Text, lnI + lnI, 1)
+                lbSenha = lbSenha + Mid(txtOperador.Text, lnI + lnI - 1, 1)
+                lbOperador = lbOperador + Mid(txtOperador.Text, lnI + lnI, 1)
             Next
-            If Not IsNumeric(lbSenha) Then Exit Sub
-            txtOperador.Text = CInt(lbSenha)
-            If IsNumeric(lbOperador) Then
-                txtSenha.Text = CDbl(lbOperador)
+            If Not IsNumeric(lbOperador) Then Exit Sub
+            txtOperador.Text = CInt(lbOperador)
+            If IsNumeric(lbSenha) Then
+                txtSenha.Text = CDbl(lbSenha)
             End If
         End If
 
