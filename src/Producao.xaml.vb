@@ -301,9 +301,9 @@ Err_TrocaCor:
     Public Sub Encerrar(Optional byOption As Byte = 0)
 
         If byOption = 1 Then
-            ' ShutdownMode 2 is OnExplicitShutdown; Shutdown then ends the whole application, not
+            ' With OnExplicitShutdown, Shutdown then ends the whole application, not
             ' just this window.
-            If ExibeMensagem("Deseja encerrar a aplicação?", DialogTypes.TipoMensagemMSGBOX.SimNao, DialogTypes.TipoMensagemIconeMSGBOX.Alerta) Then Windows.Application.Current.ShutdownMode = 2 : Windows.Application.Current.Shutdown()
+            If ExibeMensagem("Deseja encerrar a aplicação?", DialogTypes.TipoMensagemMSGBOX.SimNao, DialogTypes.TipoMensagemIconeMSGBOX.Alerta) Then Windows.Application.Current.ShutdownMode = ShutdownMode.OnExplicitShutdown : Windows.Application.Current.Shutdown()
 
         Else
             ' The timer is stopped first so no tick reloads data on a closed window.
@@ -423,7 +423,7 @@ Err_TrocaCor:
         RawPrinterHelper.EnviarMsgParaImpressora(lImpressao_ImpressoraLocal2)
 
         MSGToastJanela(myGrid, fToast, "MESA: " & pbPrintMesa & vbNewLine &
-                   "COMANDA: " & pbPrintComanda, CType(0, Toast.Toast.ToastDuration), 36, 600, 120, New Thickness(0, 0, 0, 150))
+                   "COMANDA: " & pbPrintComanda, Toast.Toast.ToastDuration.Normal, 36, 600, 120, New Thickness(0, 0, 0, 150))
 
 
         On Error GoTo 0
@@ -514,7 +514,7 @@ Err_AbrirTelaMesaItens:
         Exit Sub
 
 Err_BtPeso:
-        MSGToast(fToast, Err.Description, CType(0, Toast.Toast.ToastDuration), 36, 600, New Thickness(0, 0, 0, 10), 0)
+        MSGToast(fToast, Err.Description, Toast.Toast.ToastDuration.Normal, 36, 600, New Thickness(0, 0, 0, 10), 0)
 
     End Sub
 
