@@ -205,7 +205,7 @@ Public Class ReservaInfo
         glSQL2 = "select ComandaReserva.Ambiente, ComandaReserva.Turno, ComandaReserva.QtdePessoas, ComandaReserva.Agendamento, ComandaReserva.Cliente, ComandaReserva.Observacao, ComandaReserva.QtdeMesas, ComandaReserva.Status, " &
                 "Case ComandaMesa.Formato When 0 Then 'Quadrada(s)' When 1 Then 'Retangular(es)' When 2 then 'Redonda(s)' End As Formato, ComandaMesa.Formato as FormatoCodigo, ComandaMesa.Capacidade, "
 
-        glSQL2 = glSQL2 & "Case ComandaMesa.Formato When 0 then '" & CStr(glCommander.Path) & "\Skin\Botoes\mesa_quadrada.png' When 1 then '" & CStr(glCommander.Path) & "\Skin\Botoes\mesa_retangular.png' When 2 then '" & CStr(glCommander.Path) & "\Skin\Botoes\mesa_redonda.png' End AS Arquivo "
+        glSQL2 = glSQL2 & "Case ComandaMesa.Formato When 0 then '" & glCommander.Path & "\Skin\Botoes\mesa_quadrada.png' When 1 then '" & glCommander.Path & "\Skin\Botoes\mesa_retangular.png' When 2 then '" & glCommander.Path & "\Skin\Botoes\mesa_redonda.png' End AS Arquivo "
 
 
         glSQL2 = glSQL2 & "From ComandaReserva " &
