@@ -417,10 +417,7 @@ Err_TrocaCor:
 
         On Error GoTo Err_PrintComanda2
 
-        Dim lImpressao_ImpressoraLocal2 As String
-        lImpressao_ImpressoraLocal2 = MontaImpressao_ImpressoraLocal2(pbPrintComanda, pbPrintMesa, pbPrintQtdeItens, pbPrintItem, pbPrintAdicionais, pbPrintObs, pbPrintSetor, sender.DataContext("SequencialDia"))
-
-        RawPrinterHelper.EnviarMsgParaImpressora(lImpressao_ImpressoraLocal2)
+        RawPrinterHelper.EnviarMsgParaImpressora(MontaImpressao_ImpressoraLocal2(pbPrintComanda, pbPrintMesa, pbPrintQtdeItens, pbPrintItem, pbPrintAdicionais, pbPrintObs, pbPrintSetor, sender.DataContext("SequencialDia")))
 
         MSGToastJanela(myGrid, fToast, "MESA: " & pbPrintMesa & vbNewLine &
                    "COMANDA: " & pbPrintComanda, Toast.Toast.ToastDuration.Normal, 36, 600, 120, New Thickness(0, 0, 0, 150))
