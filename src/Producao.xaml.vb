@@ -490,7 +490,7 @@ Err_AbrirTelaMesaItens:
         fClicouBotaoInterno = True
 
         On Error Resume Next
-        Dim lGuidFaturamento As Double = sender.DataContext("Controle")
+        Dim lControleItem As Double = sender.DataContext("Controle")
         Dim lStatus As Byte = sender.DataContext("Status")
         Dim lNomeProd As String = sender.DataContext("Itens")
         On Error GoTo 0
@@ -500,7 +500,7 @@ Err_AbrirTelaMesaItens:
         If UCase(sender.DataContext("BalancaTipo")) = "P" Then
             ' Toque na Balança
             glAtualizarPeso = True
-            Dim lProdutoBalancaBaixaFRM As New ProdutoBalancaBaixa With {.fControleItemPesoBaixa = lGuidFaturamento, .fNomeProdutoPesoBaixa = lNomeProd}
+            Dim lProdutoBalancaBaixaFRM As New ProdutoBalancaBaixa With {.fControleItemPesoBaixa = lControleItem, .fNomeProdutoPesoBaixa = lNomeProd}
             lProdutoBalancaBaixaFRM.Owner = Me
             lProdutoBalancaBaixaFRM.ShowDialog()
 
