@@ -339,30 +339,30 @@ Err_Handler:
     ''' same 12-hour conversion and next-day rule as GravarReserva.
     ''' </summary>
     Public Function VerificaDataAgendamentoValida() As Boolean
-        Dim fDataIniCNV As DateTime = Convert.ToDateTime(fDataIni)
-        Dim fDataFimCNV As DateTime = Convert.ToDateTime(fDataFim)
+        Dim lDataIniCNV As DateTime = Convert.ToDateTime(fDataIni)
+        Dim lDataFimCNV As DateTime = Convert.ToDateTime(fDataFim)
 
-        Dim fHora As Integer = CInt(txtHora.Text)
-        If fHora = "12" Then
-            If txtFormatoHora.Text = "AM" Then fHora = 0
+        Dim lHora As Integer = CInt(txtHora.Text)
+        If lHora = "12" Then
+            If txtFormatoHora.Text = "AM" Then lHora = 0
         Else
-            If txtFormatoHora.Text = "PM" Then fHora = fHora + 12
+            If txtFormatoHora.Text = "PM" Then lHora = lHora + 12
         End If
 
         Dim lDataHoraComparacao As Date
         lDataHoraComparacao = Convert.ToDateTime(pbData)
         ' The hour is written without padding, for example "9:05", which Convert.ToDateTime still
         ' reads.
-        lDataHoraComparacao = Convert.ToDateTime(lDataHoraComparacao.Year & "-" & Format(lDataHoraComparacao.Month, "00") & "-" & Format(lDataHoraComparacao.Day, "00") & " " & fHora & ":" & txtMinuto.Text)
+        lDataHoraComparacao = Convert.ToDateTime(lDataHoraComparacao.Year & "-" & Format(lDataHoraComparacao.Month, "00") & "-" & Format(lDataHoraComparacao.Day, "00") & " " & lHora & ":" & txtMinuto.Text)
 
-        If fDataIniCNV.Day <> fDataFimCNV.Day Then
-            If fHora < fDataIniCNV.Hour And (fHora < fDataFimCNV.Hour Or (fHora = fDataFimCNV.Hour And CInt(txtMinuto.Text) <= fDataFimCNV.Minute)) Then
+        If lDataIniCNV.Day <> lDataFimCNV.Day Then
+            If lHora < lDataIniCNV.Hour And (lHora < lDataFimCNV.Hour Or (lHora = lDataFimCNV.Hour And CInt(txtMinuto.Text) <= lDataFimCNV.Minute)) Then
                 lDataHoraComparacao = lDataHoraComparacao.AddDays(1)
             End If
         End If
 
         VerificaDataAgendamentoValida = False
-        If lDataHoraComparacao >= fDataIniCNV And lDataHoraComparacao <= fDataFimCNV Then
+        If lDataHoraComparacao >= lDataIniCNV And lDataHoraComparacao <= lDataFimCNV Then
             VerificaDataAgendamentoValida = True
         End If
     End Function
