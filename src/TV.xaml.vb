@@ -46,10 +46,10 @@ Public Class MainWindow
     Sub CarregaItensTV()
         Dim rst As New Recordset
 
-        Dim fSetor As String = ""
+        Dim lSetor As String = ""
         ' A sector of 0 means no sector filter.
         If glSetor <> 0 Then
-            fSetor = " and Setor = " & glSetor & " "
+            lSetor = " and Setor = " & glSetor & " "
         End If
 
         ' Builds one comma-separated line of extras per item with FOR XML PATH; STUFF drops the
@@ -91,7 +91,7 @@ Public Class MainWindow
         glSQL1 &= "inner join TouchProdutoCategoriaTerminal on TouchProdutoCategoriaTerminal.Categoria = TouchProdutoCategoriaItem.Categoria and TouchProdutoCategoriaTerminal.Terminal = " & glTerminal & " "
         glSQL1 += "left Join TouchSetorProduto on TouchSetorProduto.Produto = Comanda.Produto "
         glSQL1 += "Left Join TouchSetorProducao on TouchSetorProducao.Codigo = TouchSetorProduto.Setor "
-        glSQL1 &= "where Produzido <> 0 and status IN (0,10,20,21,30) and Comanda.Comanda > 0 " & fMesa & " " & fSetor
+        glSQL1 &= "where Produzido <> 0 and status IN (0,10,20,21,30) and Comanda.Comanda > 0 " & fMesa & " " & lSetor
         glSQL1 += "group by Produto.Nome, Comanda.Controle, Comanda.Comanda, Comanda.Mesa, Comanda.Produto, Comanda.Quantidade, Comanda.QuantidadePaga, Comanda.ValorUnitario, Comanda.Status, Comanda.Encerrada, Comanda.Data, Comanda.Observacao, TouchProdutoCategoriaItem.Produzido, TouchSetorProducao.Codigo "
         ' fOrdenar must hold the full ORDER BY clause, since it is appended last.
         glSQL1 += fOrdenar
