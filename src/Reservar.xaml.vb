@@ -163,7 +163,7 @@ Err_Handler:
     End Sub
 
     Private Sub CmdOK_Click(sender As Object, e As RoutedEventArgs) Handles cmdOK.Click
-        Dim mTblReserva As New CentralCompumate.Net.Recordset
+        Dim mTblReservaExistente As New CentralCompumate.Net.Recordset
         ' The party size must fit in the seats of the selected tables. Both boxes are filled by
         ' AtualizaQtdePessoasReservaLabel.
         If CInt(tbReserva_QtdePessoas.Text) > CInt(tbReserva_MaxQtdePessoas.Text) Then
@@ -192,10 +192,10 @@ Err_Handler:
 
         ' The booking is written only when this lookup has no row. Any row means a booking under
         ' this name already exists.
-        mTblReserva.OpenService("SELECT Cliente FROM ComandaReserva " &
+        mTblReservaExistente.OpenService("SELECT Cliente FROM ComandaReserva " &
                                 "WHERE Cliente = " & ValorSQL(txtCliente.Text, CentralCompumate.Net.Recordset.TP.Texto) & " AND Agendamento BETWEEN " &
                                 ValorSQL(lDataIniSQL, CentralCompumate.Net.Recordset.TP.Texto) & " AND " & ValorSQL(lDataFimSQL, CentralCompumate.Net.Recordset.TP.Texto), "ComandaReserva", "GERAL")
-        If mTblReserva.EOF() Then
+        If mTblReservaExistente.EOF() Then
             If GravarReserva() Then
                 Me.Close()
             End If
