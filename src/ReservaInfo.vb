@@ -134,7 +134,7 @@ Public Class ReservaInfo
 
         Dim lIntStatus As Integer = -1
         Dim loTbl As New Recordset
-        Dim lStr As String = WhereReserva()
+        Dim lWhere As String = WhereReserva()
 
         ' Takes the first item marked Selecionado = 1; -1 remains when none is marked.
         For Each loItem In Me.ListBoxStatus.Items
@@ -148,7 +148,7 @@ Public Class ReservaInfo
 
         If Not Me.pbStatus = lIntStatus Then
 
-            ' Only statuses above 0 are written, to every row matching lStr.
+            ' Only statuses above 0 are written, to every row matching lWhere.
             If lIntStatus > 0 Then
 
                 loTbl.Add("", Nothing, Recordset.TP.Texto)
@@ -156,7 +156,7 @@ Public Class ReservaInfo
 
                 glCommander.AtribuirDataOperador(loTbl)
 
-                Service.ExecuteService("UPDATE ComandaReserva " & loTbl.Update(False) & lStr, "GERAL", Guid.NewGuid(), False, True)
+                Service.ExecuteService("UPDATE ComandaReserva " & loTbl.Update(False) & lWhere, "GERAL", Guid.NewGuid(), False, True)
 
             ElseIf lIntStatus = 0 Then
 
