@@ -534,7 +534,7 @@ L0:
         txtQtdeTeleEntrega.Text = glCommander.ValNull(glCommander.SoNumeros(txtQtdeTeleEntrega.Text, ""), "**")
         If txtQtdeTeleEntrega.Text = "0" Then txtQtdeTeleEntrega.Text = "1"
     End Sub
-    Private Sub TxttxtAdiantamento_GotFocus(sender As Object, e As RoutedEventArgs) Handles txtAdiantamento.GotFocus
+    Private Sub TxtAdiantamento_GotFocus(sender As Object, e As RoutedEventArgs) Handles txtAdiantamento.GotFocus
         AbrirTecladoVirtualAdiantamento()
         Dim lTxt As TextBox = sender
         txtAdiantamento.Focus()
