@@ -224,10 +224,10 @@ Public Class DeliveryOrderWindow
             If lTblTeleEntregaOBS.Fields("FormaPgtoAdiantamento") > 0 Then
                 SelecionaFormaPagamentoAdiantamento(lTblTeleEntregaOBS.Fields("FormaPgtoAdiantamento"))
             Else
-                Dim lFingPGTO As String
-                lFingPGTO = glTerminalPDVCondicaoPGTOAdiantamento
-                If lFingPGTO = "" Then lFingPGTO = "0"
-                If lFingPGTO = "0" Then cmbCondicaoPGTO.SelectedIndex = 0 Else SelecionaFormaPagamentoAdiantamento(lFingPGTO)
+                Dim lCondPGTO As String
+                lCondPGTO = glTerminalPDVCondicaoPGTOAdiantamento
+                If lCondPGTO = "" Then lCondPGTO = "0"
+                If lCondPGTO = "0" Then cmbCondicaoPGTO.SelectedIndex = 0 Else SelecionaFormaPagamentoAdiantamento(lCondPGTO)
             End If
         End If
     End Sub
