@@ -507,9 +507,9 @@ L0:
         MsgBox("Função AbrirTecladoVirtualTeleEntrega" & vbNewLine & "Erro: " & Err.Number & vbNewLine & Err.Description, MsgBoxStyle.Critical, "Erro")
     End Sub
     Public Sub FecharTecladoVirtual()
-        Dim p() As Process = Process.GetProcessesByName("osk")
+        Dim lProcessosOSK() As Process = Process.GetProcessesByName("osk")
         On Error Resume Next
-        For Each item As Process In p
+        For Each item As Process In lProcessosOSK
             item.Kill()
         Next
         On Error GoTo L0
