@@ -22,9 +22,9 @@ Public Class AmbienteWindow
         ' Stays empty when no row has Selecionado = 1.
         RetornaOpcaoAmbiente = ""
 
-        For Each obj In ListBoxAmbiente.Items
-            If obj("Selecionado") = 1 Then
-                RetornaOpcaoAmbiente = obj("Codigo")
+        For Each lItem In ListBoxAmbiente.Items
+            If lItem("Selecionado") = 1 Then
+                RetornaOpcaoAmbiente = lItem("Codigo")
                 Exit For
             End If
         Next
@@ -42,13 +42,13 @@ Public Class AmbienteWindow
         ListBoxAmbiente.ItemsSource = objRst.DataTable.DefaultView
 
         Dim lCont As Integer = 0
-        For Each obj In ListBoxAmbiente.Items
+        For Each lItem In ListBoxAmbiente.Items
 
             ' Set pbCodigoAmbiente before the window loads, because rows are marked here; the
             ' matching row gets Selecionado = 1 and bold text.
-            If pbCodigoAmbiente = obj("Codigo") Then
-                obj("Selecionado") = 1
-                obj("FontWeight") = "Bold"
+            If pbCodigoAmbiente = lItem("Codigo") Then
+                lItem("Selecionado") = 1
+                lItem("FontWeight") = "Bold"
             End If
 
             lCont = lCont + 1
@@ -66,8 +66,8 @@ Public Class AmbienteWindow
     Private Sub ItemButton_Click(sender As Object, e As RoutedEventArgs)
 
         ' The touched row is the one chosen.
-        For Each obj In ListBoxAmbiente.Items
-            obj("Selecionado") = If(obj Is sender.DataContext, 1, 0)
+        For Each lItem In ListBoxAmbiente.Items
+            lItem("Selecionado") = If(lItem Is sender.DataContext, 1, 0)
         Next
         glAmbiente = CInt(RetornaOpcaoAmbiente())
         Close()
