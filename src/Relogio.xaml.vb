@@ -66,17 +66,17 @@ Public Class Relogio
 
 
         ' Center the rotation at the middle of the image.
-        Dim info As RotateTransform
-        info = New RotateTransform
+        Dim lRotacao As RotateTransform
+        lRotacao = New RotateTransform
         ' RelativeTransform works in 0 to 1 coordinates of the brush, so 0.5, 0.5 turns the hand
         ' about the middle of the 768 image.
-        info.CenterX = 0.5
-        info.CenterY = 0.5
+        lRotacao.CenterX = 0.5
+        lRotacao.CenterY = 0.5
         ' Besides the angle, this call points fTextBlock and fBorder at the hour's button, so the
         ' highlight just below must stay between this call and the minute call, which repoints
         ' them.
-        info.Angle = RetornaGrausRotacionarPonteiroRelogio(0, glHora)
-        imgHora.RelativeTransform = info
+        lRotacao.Angle = RetornaGrausRotacionarPonteiroRelogio(0, glHora)
+        imgHora.RelativeTransform = lRotacao
 
         ' Only the button for the value being chosen is highlighted, even though both hands are
         ' drawn.
@@ -96,13 +96,13 @@ Public Class Relogio
 
 
         ' Center the rotation at the middle of the image.
-        info = New RotateTransform
-        info.CenterX = 0.5
-        info.CenterY = 0.5
+        lRotacao = New RotateTransform
+        lRotacao.CenterX = 0.5
+        lRotacao.CenterY = 0.5
         ' This call repoints fTextBlock and fBorder at the minute's button; the highlight below
         ' depends on that.
-        info.Angle = RetornaGrausRotacionarPonteiroRelogio(1, glMinuto)
-        imgMinuto.RelativeTransform = info
+        lRotacao.Angle = RetornaGrausRotacionarPonteiroRelogio(1, glMinuto)
+        imgMinuto.RelativeTransform = lRotacao
 
         If Me.pbTipo = 1 Then
 
