@@ -35,8 +35,7 @@ Public Class Relogio
         If pbFormPrincipal Is Nothing Then
             ' The window is only constructed here so that AplicaEstiloFonteOutlined can be called
             ' on it; this code does not show it.
-            Dim frmP As New PrincipalWindow()
-            pbFormPrincipal = frmP
+            pbFormPrincipal = New PrincipalWindow()
         End If
 
         ' The plain labels are hidden in the layout; only these outlined copies are seen, so text
