@@ -50,11 +50,9 @@ Public Class ProductionWindow
 
         CarregaImagens()
 
-        Dim bullet_red As New ImageSourceConverter
-        sNovo.Source = bullet_red.ConvertFromString(glCommander.Path & "\Skin\Geral\bullet-red.png")
+        sNovo.Source = New ImageSourceConverter().ConvertFromString(glCommander.Path & "\Skin\Geral\bullet-red.png")
 
-        Dim bullet_yellow As New ImageSourceConverter
-        sProducao.Source = bullet_yellow.ConvertFromString(glCommander.Path & "\Skin\Geral\bullet-yellow.png")
+        sProducao.Source = New ImageSourceConverter().ConvertFromString(glCommander.Path & "\Skin\Geral\bullet-yellow.png")
 
         Producao.Background = pbVetImagensTelaPrincipal(41)
 
