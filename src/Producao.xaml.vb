@@ -448,11 +448,11 @@ Err_PrintComanda2:
         ' Delivery orders open as table -1 and pick-up orders as -2. The pick-up check runs last,
         ' so it wins if both apply.
         If VerificaTeleEntrega(lComanda) Then
-            glMesaItens = -1
+            glMesaItens = Enums.TipoMesa.TeleEntrega
         End If
 
         If VerificaVemBuscar(lComanda) Then
-            glMesaItens = -2
+            glMesaItens = Enums.TipoMesa.VemBuscar
         End If
 
         AbrirTelaMesaItens(Me)
