@@ -192,7 +192,7 @@ Public Class ProductionWindow
     ''' skip its own status change and clear the flag. Status 100 always returns the item to status
     ''' 0.
     ''' </summary>
-    Private Sub ItensProducaoButton2_Click(sender As Object, e As RoutedEventArgs)
+    Private Sub CmdDesfazer_Click(sender As Object, e As RoutedEventArgs)
 
         TrocaCor(sender, e, 100)
         CarregaItensProducao()
