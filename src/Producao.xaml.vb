@@ -50,11 +50,9 @@ Public Class ProductionWindow
 
         CarregaImagens()
 
-        Dim bullet_red As New ImageSourceConverter
-        sNovo.Source = bullet_red.ConvertFromString(glCommander.Path & "\Skin\Geral\bullet-red.png")
+        sNovo.Source = New ImageSourceConverter().ConvertFromString(glCommander.Path & "\Skin\Geral\bullet-red.png")
 
-        Dim bullet_yellow As New ImageSourceConverter
-        sProducao.Source = bullet_yellow.ConvertFromString(glCommander.Path & "\Skin\Geral\bullet-yellow.png")
+        sProducao.Source = New ImageSourceConverter().ConvertFromString(glCommander.Path & "\Skin\Geral\bullet-yellow.png")
 
         Producao.Background = pbVetImagensTelaPrincipal(41)
 
@@ -194,7 +192,7 @@ Public Class ProductionWindow
     ''' skip its own status change and clear the flag. Status 100 always returns the item to status
     ''' 0.
     ''' </summary>
-    Private Sub ItensProducaoButton2_Click(sender As Object, e As RoutedEventArgs)
+    Private Sub CmdDesfazer_Click(sender As Object, e As RoutedEventArgs)
 
         TrocaCor(sender, e, 100)
         CarregaItensProducao()
@@ -301,9 +299,9 @@ Err_TrocaCor:
     Public Sub Encerrar(Optional byOption As Byte = 0)
 
         If byOption = 1 Then
-            ' ShutdownMode 2 is OnExplicitShutdown; Shutdown then ends the whole application, not
+            ' With OnExplicitShutdown, Shutdown then ends the whole application, not
             ' just this window.
-            If ExibeMensagem("Deseja encerrar a aplicação?", DialogTypes.TipoMensagemMSGBOX.SimNao, DialogTypes.TipoMensagemIconeMSGBOX.Alerta) Then Windows.Application.Current.ShutdownMode = 2 : Windows.Application.Current.Shutdown()
+            If ExibeMensagem("Deseja encerrar a aplicação?", DialogTypes.TipoMensagemMSGBOX.SimNao, DialogTypes.TipoMensagemIconeMSGBOX.Alerta) Then Windows.Application.Current.ShutdownMode = ShutdownMode.OnExplicitShutdown : Windows.Application.Current.Shutdown()
 
         Else
             ' The timer is stopped first so no tick reloads data on a closed window.
@@ -417,13 +415,10 @@ Err_TrocaCor:
 
         On Error GoTo Err_PrintComanda2
 
-        Dim lImpressao_ImpressoraLocal2 As String
-        lImpressao_ImpressoraLocal2 = MontaImpressao_ImpressoraLocal2(pbPrintComanda, pbPrintMesa, pbPrintQtdeItens, pbPrintItem, pbPrintAdicionais, pbPrintObs, pbPrintSetor, sender.DataContext("SequencialDia"))
-
-        RawPrinterHelper.EnviarMsgParaImpressora(lImpressao_ImpressoraLocal2)
+        RawPrinterHelper.EnviarMsgParaImpressora(MontaImpressao_ImpressoraLocal2(pbPrintComanda, pbPrintMesa, pbPrintQtdeItens, pbPrintItem, pbPrintAdicionais, pbPrintObs, pbPrintSetor, sender.DataContext("SequencialDia")))
 
         MSGToastJanela(myGrid, fToast, "MESA: " & pbPrintMesa & vbNewLine &
-                   "COMANDA: " & pbPrintComanda, CType(0, Toast.Toast.ToastDuration), 36, 600, 120, New Thickness(0, 0, 0, 150))
+                   "COMANDA: " & pbPrintComanda, Toast.Toast.ToastDuration.Normal, 36, 600, 120, New Thickness(0, 0, 0, 150))
 
 
         On Error GoTo 0
@@ -453,11 +448,11 @@ Err_PrintComanda2:
         ' Delivery orders open as table -1 and pick-up orders as -2. The pick-up check runs last,
         ' so it wins if both apply.
         If VerificaTeleEntrega(lComanda) Then
-            glMesaItens = -1
+            glMesaItens = Enums.TipoMesa.TeleEntrega
         End If
 
         If VerificaVemBuscar(lComanda) Then
-            glMesaItens = -2
+            glMesaItens = Enums.TipoMesa.VemBuscar
         End If
 
         AbrirTelaMesaItens(Me)
@@ -493,7 +488,7 @@ Err_AbrirTelaMesaItens:
         fClicouBotaoInterno = True
 
         On Error Resume Next
-        Dim lGuidFaturamento As Double = sender.DataContext("Controle")
+        Dim lControleItem As Double = sender.DataContext("Controle")
         Dim lStatus As Byte = sender.DataContext("Status")
         Dim lNomeProd As String = sender.DataContext("Itens")
         On Error GoTo 0
@@ -503,7 +498,7 @@ Err_AbrirTelaMesaItens:
         If UCase(sender.DataContext("BalancaTipo")) = "P" Then
             ' Toque na Balança
             glAtualizarPeso = True
-            Dim lProdutoBalancaBaixaFRM As New ProdutoBalancaBaixa With {.fControleItemPesoBaixa = lGuidFaturamento, .fNomeProdutoPesoBaixa = lNomeProd}
+            Dim lProdutoBalancaBaixaFRM As New ProdutoBalancaBaixa With {.fControleItemPesoBaixa = lControleItem, .fNomeProdutoPesoBaixa = lNomeProd}
             lProdutoBalancaBaixaFRM.Owner = Me
             lProdutoBalancaBaixaFRM.ShowDialog()
 
@@ -514,7 +509,7 @@ Err_AbrirTelaMesaItens:
         Exit Sub
 
 Err_BtPeso:
-        MSGToast(fToast, Err.Description, CType(0, Toast.Toast.ToastDuration), 36, 600, New Thickness(0, 0, 0, 10), 0)
+        MSGToast(fToast, Err.Description, Toast.Toast.ToastDuration.Normal, 36, 600, New Thickness(0, 0, 0, 10), 0)
 
     End Sub
 

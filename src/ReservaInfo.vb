@@ -134,7 +134,7 @@ Public Class ReservaInfo
 
         Dim lIntStatus As Integer = -1
         Dim loTbl As New Recordset
-        Dim lStr As String = WhereReserva()
+        Dim lWhere As String = WhereReserva()
 
         ' Takes the first item marked Selecionado = 1; -1 remains when none is marked.
         For Each loItem In Me.ListBoxStatus.Items
@@ -148,7 +148,7 @@ Public Class ReservaInfo
 
         If Not Me.pbStatus = lIntStatus Then
 
-            ' Only statuses above 0 are written, to every row matching lStr.
+            ' Only statuses above 0 are written, to every row matching lWhere.
             If lIntStatus > 0 Then
 
                 loTbl.Add("", Nothing, Recordset.TP.Texto)
@@ -156,7 +156,7 @@ Public Class ReservaInfo
 
                 glCommander.AtribuirDataOperador(loTbl)
 
-                Service.ExecuteService("UPDATE ComandaReserva " & loTbl.Update(False) & lStr, "GERAL", Guid.NewGuid(), False, True)
+                Service.ExecuteService("UPDATE ComandaReserva " & loTbl.Update(False) & lWhere, "GERAL", Guid.NewGuid(), False, True)
 
             ElseIf lIntStatus = 0 Then
 
@@ -205,7 +205,7 @@ Public Class ReservaInfo
         glSQL2 = "select ComandaReserva.Ambiente, ComandaReserva.Turno, ComandaReserva.QtdePessoas, ComandaReserva.Agendamento, ComandaReserva.Cliente, ComandaReserva.Observacao, ComandaReserva.QtdeMesas, ComandaReserva.Status, " &
                 "Case ComandaMesa.Formato When 0 Then 'Quadrada(s)' When 1 Then 'Retangular(es)' When 2 then 'Redonda(s)' End As Formato, ComandaMesa.Formato as FormatoCodigo, ComandaMesa.Capacidade, "
 
-        glSQL2 = glSQL2 & "Case ComandaMesa.Formato When 0 then '" & CStr(glCommander.Path) & "\Skin\Botoes\mesa_quadrada.png' When 1 then '" & CStr(glCommander.Path) & "\Skin\Botoes\mesa_retangular.png' When 2 then '" & CStr(glCommander.Path) & "\Skin\Botoes\mesa_redonda.png' End AS Arquivo "
+        glSQL2 = glSQL2 & "Case ComandaMesa.Formato When 0 then '" & glCommander.Path & "\Skin\Botoes\mesa_quadrada.png' When 1 then '" & glCommander.Path & "\Skin\Botoes\mesa_retangular.png' When 2 then '" & glCommander.Path & "\Skin\Botoes\mesa_redonda.png' End AS Arquivo "
 
 
         glSQL2 = glSQL2 & "From ComandaReserva " &

@@ -224,10 +224,10 @@ Public Class DeliveryOrderWindow
             If lTblTeleEntregaOBS.Fields("FormaPgtoAdiantamento") > 0 Then
                 SelecionaFormaPagamentoAdiantamento(lTblTeleEntregaOBS.Fields("FormaPgtoAdiantamento"))
             Else
-                Dim lFingPGTO As String
-                lFingPGTO = glTerminalPDVCondicaoPGTOAdiantamento
-                If lFingPGTO = "" Then lFingPGTO = "0"
-                If lFingPGTO = "0" Then cmbCondicaoPGTO.SelectedIndex = 0 Else SelecionaFormaPagamentoAdiantamento(lFingPGTO)
+                Dim lCondPGTO As String
+                lCondPGTO = glTerminalPDVCondicaoPGTOAdiantamento
+                If lCondPGTO = "" Then lCondPGTO = "0"
+                If lCondPGTO = "0" Then cmbCondicaoPGTO.SelectedIndex = 0 Else SelecionaFormaPagamentoAdiantamento(lCondPGTO)
             End If
         End If
     End Sub
@@ -507,9 +507,9 @@ L0:
         MsgBox("Função AbrirTecladoVirtualTeleEntrega" & vbNewLine & "Erro: " & Err.Number & vbNewLine & Err.Description, MsgBoxStyle.Critical, "Erro")
     End Sub
     Public Sub FecharTecladoVirtual()
-        Dim p() As Process = Process.GetProcessesByName("osk")
+        Dim lProcessosOSK() As Process = Process.GetProcessesByName("osk")
         On Error Resume Next
-        For Each item As Process In p
+        For Each item As Process In lProcessosOSK
             item.Kill()
         Next
         On Error GoTo L0
@@ -534,7 +534,7 @@ L0:
         txtQtdeTeleEntrega.Text = glCommander.ValNull(glCommander.SoNumeros(txtQtdeTeleEntrega.Text, ""), "**")
         If txtQtdeTeleEntrega.Text = "0" Then txtQtdeTeleEntrega.Text = "1"
     End Sub
-    Private Sub TxttxtAdiantamento_GotFocus(sender As Object, e As RoutedEventArgs) Handles txtAdiantamento.GotFocus
+    Private Sub TxtAdiantamento_GotFocus(sender As Object, e As RoutedEventArgs) Handles txtAdiantamento.GotFocus
         AbrirTecladoVirtualAdiantamento()
         Dim lTxt As TextBox = sender
         txtAdiantamento.Focus()
