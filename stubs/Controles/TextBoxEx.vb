@@ -274,7 +274,7 @@ Namespace TextBoxEx
                 Dim lAvancar As Boolean = (e.KeyCode = Keys.Enter)
                 e.Handled = True
                 e.SuppressKeyPress = True
-                Dim lRecipiente As Control = If(CType(FindForm(), Control), Parent)
+                Dim lRecipiente As Control = If(FindForm(), Parent)
                 If lRecipiente IsNot Nothing Then lRecipiente.SelectNextControl(Me, lAvancar, True, True, True)
                 Return
             End If
