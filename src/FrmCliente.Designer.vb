@@ -748,7 +748,7 @@ Partial Class FrmCliente
         Me.ResumeLayout(False)
         Me.PerformLayout()
 
-        ' The handlers of FrmCliente.3.vb and FrmCliente.4.vb that carry no Handles clause.
+        ' The handlers of FrmCliente.Campos.vb and FrmCliente.Historico.vb that carry no Handles clause.
         AddHandler Me.txtCodigo.GotFocus, AddressOf Me.TxtCodigo_GotFocus
         AddHandler Me.txtCodigo.KeyDown, AddressOf Me.TxtCodigo_KeyDown
         AddHandler Me.txtCodigo.LostFocus, AddressOf Me.TxtCodigo_LostFocus

@@ -262,7 +262,7 @@ Erro:
 
                 F.Show()
 
-                glMesaItens = -3
+                glMesaItens = Enums.TipoMesa.Site
 
                 AbrirTelaMesaItens(F)
 

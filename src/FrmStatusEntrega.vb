@@ -259,7 +259,7 @@ Public Class FrmStatusEntrega
 
         ' The toast goes on another form's grid because this window closes straight away. It is made
         ' here, so that the form holds no WPF field and loads where WPF is not there.
-        MSGToastJanela(pbFormMesaItens.myGrid, New Toast.Toast, lsMSG, Toast.Toast.ToastDuration.Normal, 36, 650, 120, New System.Windows.Thickness(0, 0, 0, 10))
+        MSGToastJanela(pbFormMesaItens.myGrid, New Toast.Toast, lsMSG, CType(0, Toast.Toast.ToastDuration), 36, 650, 120, New System.Windows.Thickness(0, 0, 0, 10))
         Me.Close()
         Exit Sub
 

@@ -200,7 +200,7 @@ Partial Module Module3
         End Using
     End Sub
 
-    Public Function ConvertImagetoBytes(ByVal BM As Drawing.Bitmap, Optional byPixelsCentralizar As Integer = 0) As Byte()
+    Public Function ConvertImagetoBytes(ByVal BM As Drawing.Bitmap, Optional byEspacosCentralizar As Integer = 0) As Byte()
         Dim bmData As BitMapData = GetBitmapData(BM)
         Dim memStream As New MemoryStream()
         Dim binWriter As New BinaryWriter(memStream)
@@ -220,9 +220,9 @@ Partial Module Module3
         While Linha < bmData.Height
             Dim bytesImagem() As Byte
 
-            ' Each band starts after byPixelsCentralizar spaces, which centre the image on the line.
-            If byPixelsCentralizar > 0 Then
-                For x = 1 To byPixelsCentralizar
+            ' Each band starts after byEspacosCentralizar spaces, which centre the image on the line.
+            If byEspacosCentralizar > 0 Then
+                For x = 1 To byEspacosCentralizar
                     binWriter.Write(CChar(" "))
                 Next
             End If
@@ -357,8 +357,8 @@ Partial Module Module3
     End Sub
 
     Public Sub AbrirTelaMesaItens(byWindow As Window)
-        If glMesaItens = -3 Then
-            ' The -3 screen, site orders, requires this permission check before it opens.
+        If glMesaItens = Enums.TipoMesa.Site Then
+            ' The site orders screen requires this permission check before it opens.
             If Not OperadorPodeExcluirItem() Then
                 ExibeMensagem("Operador Não tem Permissão para CONFIRMAR/RECUSAR pedidos realizados pelo site.", TipoMensagemMSGBOX.OK, TipoMensagemIconeMSGBOX.Alerta)
                 Exit Sub

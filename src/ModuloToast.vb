@@ -3,8 +3,8 @@ Imports System.Windows.Controls
 Imports System.Windows.Threading
 
 ''' <summary>
-''' The toast notices of the WPF screens. They were the region "WPF" of Module3, and live apart so
-''' that Module3 loads where WPF is not there (Mono).
+''' The toast notices of the WPF screens. They live apart from Module3 so that Module3 loads where
+''' WPF is not there (Mono).
 ''' </summary>
 Module ModuloToast
 

@@ -418,7 +418,7 @@ Err_TrocaCor:
         RawPrinterHelper.EnviarMsgParaImpressora(MontaImpressao_ImpressoraLocal2(pbPrintComanda, pbPrintMesa, pbPrintQtdeItens, pbPrintItem, pbPrintAdicionais, pbPrintObs, pbPrintSetor, sender.DataContext("SequencialDia")))
 
         MSGToastJanela(myGrid, fToast, "MESA: " & pbPrintMesa & vbNewLine &
-                   "COMANDA: " & pbPrintComanda, Toast.Toast.ToastDuration.Normal, 36, 600, 120, New Thickness(0, 0, 0, 150))
+                   "COMANDA: " & pbPrintComanda, CType(0, Toast.Toast.ToastDuration), 36, 600, 120, New Thickness(0, 0, 0, 150))
 
 
         On Error GoTo 0
@@ -509,7 +509,7 @@ Err_AbrirTelaMesaItens:
         Exit Sub
 
 Err_BtPeso:
-        MSGToast(fToast, Err.Description, Toast.Toast.ToastDuration.Normal, 36, 600, New Thickness(0, 0, 0, 10), 0)
+        MSGToast(fToast, Err.Description, CType(0, Toast.Toast.ToastDuration), 36, 600, New Thickness(0, 0, 0, 10), 0)
 
     End Sub
 

@@ -20,7 +20,7 @@ Public Class RptComandas
 
     Private ReadOnly fXml As String
 
-    Public AUX As integer
+    Public WrappedLineCount As Integer
 
 
     private fY as single
@@ -746,7 +746,7 @@ Public Class RptComandas
 
 		Dim mCB As PdfContentByte = fPDFWriter.DirectContent
 
-		AUX = 0
+		WrappedLineCount = 0
 		mTextos = Split(byTexto, vbCrLf)
 		For mSuperiorLinha = 0 To UBound(mTextos)
 			If Not Len(mTextos(mSuperiorLinha)) > byQtdeCaracteresLinha Then
@@ -800,16 +800,16 @@ Public Class RptComandas
                                 byPosicaoY -= byEspacamentoEntreLinhas
                                 mLinha = ""
                                 ' Steps back so the word that did not fit is tried again on the
-                                ' now empty line. AUX counts these breaks.
+                                ' now empty line. WrappedLineCount counts these breaks.
                                 mSuperiorPalavras -= 1
-                                AUX += 1
+                                WrappedLineCount += 1
                             else
                                 mCB.SetColorFill(byForeColor)
                                 Call PDFTexto(byPosicaoX, byPosicaoY, byFonte, byTamanho, byAlinhamento, byTipo, mLinha, 0, byForeColor)
                                 byPosicaoY -= byEspacamentoEntreLinhas
                                 mLinha = ""
                                 mSuperiorPalavras -= 1
-                                AUX += 1
+                                WrappedLineCount += 1
                             End If
 						End If
 					End If
